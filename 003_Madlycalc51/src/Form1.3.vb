@@ -3,7 +3,7 @@ Imports System.Math
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private Sub Panel2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub Panel2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Panel2.MouseDown
       ' These hold numbers as text. Where they meet a number with + or a comparison below, Visual
       ' Basic turns them back into Double, so he + padBotWidth is an addition, not a join. The pad
       ' is cut into 4 columns of toppanel and rows of PnlHight. With Panel2.Width 240, the columns
@@ -279,7 +279,7 @@ Partial Public Class Form1
       vibra()
     End Sub
         
-    Private Sub Panel2_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub Panel2_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Panel2.Paint
         ' Each repaint calls p2p with whatever fD holds at that moment.
         p2p()
     End Sub

@@ -9,16 +9,16 @@ Partial Public Class Form1
         ' Only the four rotation angles are tested, so b1 and bs1 are set on every path. The
         ' bs*.png file is the key at rest and b*.png is the key pressed.
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
-            bs1 = New Bitmap(pathOnly & "\themes\" & thPath & "\bs1.png")
-            b1 = New Bitmap(pathOnly & "\themes\" & thPath & "\b1.png")
+            bs1 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs1.png").Replace("\", "/"))
+            b1 = New Bitmap((pathOnly & "\themes\" & thPath & "\b1.png").Replace("\", "/"))
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
-            bs1 = New Bitmap(pathOnly & "\themes\" & thPath & "\bs2.png")
-            b1 = New Bitmap(pathOnly & "\themes\" & thPath & "\b2.png")
+            bs1 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs2.png").Replace("\", "/"))
+            b1 = New Bitmap((pathOnly & "\themes\" & thPath & "\b2.png").Replace("\", "/"))
         End If
-        ' w and h are Strings, so each use converts them back to a number. Example: Panel2.Width
-        ' 240 gives w = "60" and a font size of 10; Panel1.Height 300 gives h = "60".
-        Dim w, h As String
+        ' Example: Panel2.Width 240 gives w = 60 and a font size of 10; Panel1.Height 300 gives
+        ' h = 60.
+        Dim w, h As Single
         w = Panel2.Width / 4
         ' Rows are sized from Panel1's height, split into five: the title row and four key rows.
         h = Panel1.Height / 5
@@ -26,15 +26,15 @@ Partial Public Class Form1
         Dim rec As Rectangle = New Rectangle(0, 0, Panel2.Width, h)
         ' bs7.png and b7.png are opened here in every orientation, so both must exist in the theme
         ' folder. b7 holds a bs*.png file and is drawn when fD is empty.
-        Dim b7 As Bitmap = New Bitmap(pathOnly & "\themes\" & thPath & "\bs7.png")
-        Dim bs7 As Bitmap = New Bitmap(pathOnly & "\themes\" & thPath & "\b7.png")
+        Dim b7 As Bitmap = New Bitmap((pathOnly & "\themes\" & thPath & "\bs7.png").Replace("\", "/"))
+        Dim bs7 As Bitmap = New Bitmap((pathOnly & "\themes\" & thPath & "\b7.png").Replace("\", "/"))
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
-            b7 = New Bitmap(pathOnly & "\themes\" & thPath & "\bs8.png")
-            bs7 = New Bitmap(pathOnly & "\themes\" & thPath & "\b8.png")
+            b7 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs8.png").Replace("\", "/"))
+            bs7 = New Bitmap((pathOnly & "\themes\" & thPath & "\b8.png").Replace("\", "/"))
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
-            b7 = New Bitmap(pathOnly & "\themes\" & thPath & "\bs7.png")
-            bs7 = New Bitmap(pathOnly & "\themes\" & thPath & "\b7.png")
+            b7 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs7.png").Replace("\", "/"))
+            bs7 = New Bitmap((pathOnly & "\themes\" & thPath & "\b7.png").Replace("\", "/"))
         End If
         ' An empty fD draws every key at rest. A key name draws only that key pressed, over
         ' whatever the last full draw left.
@@ -97,15 +97,15 @@ Partial Public Class Form1
         g.DrawString("nPr", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 3.5 + w * 2, h / 4 + 2 * h)
         g.DrawString("lg", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 3.5 + w * 3, h / 4 + 2 * h)
 
-        Dim bs5 As Bitmap = New Bitmap(pathOnly & "\themes\" & thPath & "\bs5.png")
-        Dim b5 As Bitmap = New Bitmap(pathOnly & "\themes\" & thPath & "\b5.png")
+        Dim bs5 As Bitmap = New Bitmap((pathOnly & "\themes\" & thPath & "\bs5.png").Replace("\", "/"))
+        Dim b5 As Bitmap = New Bitmap((pathOnly & "\themes\" & thPath & "\b5.png").Replace("\", "/"))
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
-            bs5 = New Bitmap(pathOnly & "\themes\" & thPath & "\bs4.png")
-            b5 = New Bitmap(pathOnly & "\themes\" & thPath & "\b4.png")
+            bs5 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs4.png").Replace("\", "/"))
+            b5 = New Bitmap((pathOnly & "\themes\" & thPath & "\b4.png").Replace("\", "/"))
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
-            bs5 = New Bitmap(pathOnly & "\themes\" & thPath & "\bs5.png")
-            b5 = New Bitmap(pathOnly & "\themes\" & thPath & "\b5.png")
+            bs5 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs5.png").Replace("\", "/"))
+            b5 = New Bitmap((pathOnly & "\themes\" & thPath & "\b5.png").Replace("\", "/"))
         End If
         ' Floor and Round take a double-width cell over columns 0 and 1, so their rows hold three
         ' keys.

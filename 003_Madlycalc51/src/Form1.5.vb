@@ -13,8 +13,8 @@ Partial Public Class Form1
         Dim b As Integer
         ' These loads run before the orientation checks, so b1.png and bs1.png must exist in the
         ' theme folder even in landscape, where they are replaced.
-        Dim pic1d As Bitmap = New Bitmap(pathOnly & "\themes\" & thPath & "\bs1.png")
-        Dim pic1u As Bitmap = New Bitmap(pathOnly & "\themes\" & thPath & "\b1.png")
+        Dim pic1d As Bitmap = New Bitmap((pathOnly & "\themes\" & thPath & "\bs1.png").Replace("\", "/"))
+        Dim pic1u As Bitmap = New Bitmap((pathOnly & "\themes\" & thPath & "\b1.png").Replace("\", "/"))
         ' The screen width picks the divisor, but the form's Width is what gets divided, and the
         ' result is rounded to an Integer point size.
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
@@ -44,22 +44,21 @@ Partial Public Class Form1
             End If
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
-            pic1u = New Bitmap(pathOnly & "\themes\" & thPath & "\b1.png")
-            pic1d = New Bitmap(pathOnly & "\themes\" & thPath & "\bs1.png")
+            pic1u = New Bitmap((pathOnly & "\themes\" & thPath & "\b1.png").Replace("\", "/"))
+            pic1d = New Bitmap((pathOnly & "\themes\" & thPath & "\bs1.png").Replace("\", "/"))
 
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Then
-            pic1u = New Bitmap(pathOnly & "\themes\" & thPath & "\b2.png")
-            pic1d = New Bitmap(pathOnly & "\themes\" & thPath & "\bs2.png")
+            pic1u = New Bitmap((pathOnly & "\themes\" & thPath & "\b2.png").Replace("\", "/"))
+            pic1d = New Bitmap((pathOnly & "\themes\" & thPath & "\bs2.png").Replace("\", "/"))
 
         End If
         Dim pic3d, pic3u As Bitmap
         Dim pic6d, pic6u As Bitmap
-        ' pW and pH hold the cell size as text, and each later use converts it back to a number,
-        ' so a fractional quarter such as "57.5" from a 230-pixel panel reaches the
-        ' multiplications unrounded.
-        Dim pW As String = Panel1.Width / 4
-        Dim pH As String = Panel1.Height / 5
+        ' pW and pH hold the cell size unrounded, so a fractional quarter such as 57.5 from a
+        ' 230-pixel panel reaches the multiplications unrounded.
+        Dim pW As Single = Panel1.Width / 4
+        Dim pH As Single = Panel1.Height / 5
         ' This is a source rectangle: DrawImage copies the top-left pW by pH pixels of the theme
         ' image unscaled, so each button image must be at least one cell in size.
         Dim rec1d As Rectangle = New Rectangle(0, 0, pW, pH)
@@ -123,24 +122,24 @@ Partial Public Class Form1
         textGfx.DrawString("2", btnFont, Br, pW / 2.5 + pW, pH / 4 + 0 + pH * 3)
         textGfx.DrawString("3", btnFont, Br, pW / 2.5 + pW * 2, pH / 4 + 0 + pH * 3)
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
-            pic3d = New Bitmap(pathOnly & "\themes\" & thPath & "\bs3.png")
-            pic3u = New Bitmap(pathOnly & "\themes\" & thPath & "\b3.png")
+            pic3d = New Bitmap((pathOnly & "\themes\" & thPath & "\bs3.png").Replace("\", "/"))
+            pic3u = New Bitmap((pathOnly & "\themes\" & thPath & "\b3.png").Replace("\", "/"))
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
-            pic3d = New Bitmap(pathOnly & "\themes\" & thPath & "\b6.png")
-            pic3u = New Bitmap(pathOnly & "\themes\" & thPath & "\bs6.png")
+            pic3d = New Bitmap((pathOnly & "\themes\" & thPath & "\b6.png").Replace("\", "/"))
+            pic3u = New Bitmap((pathOnly & "\themes\" & thPath & "\bs6.png").Replace("\", "/"))
         End If
         ' The "=" key is two cells tall, covering column 3 of rows 3 and 4.
         Dim rec3d As Rectangle = New Rectangle(0, 0, pW, pH * 2)
         If fD = "" Then panelGfx.DrawImage(pic3d, pW * 3, 0 + pH * 3 + 1, rec3d, GraphicsUnit.Pixel)
         If fD = "=" Then panelGfx.DrawImage(pic3u, pW * 3, 0 + pH * 3 + 1, rec3d, GraphicsUnit.Pixel) ' sym "="
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
-            pic6d = New Bitmap(pathOnly & "\themes\" & thPath & "\bs4.png")
-            pic6u = New Bitmap(pathOnly & "\themes\" & thPath & "\b4.png")
+            pic6d = New Bitmap((pathOnly & "\themes\" & thPath & "\bs4.png").Replace("\", "/"))
+            pic6u = New Bitmap((pathOnly & "\themes\" & thPath & "\b4.png").Replace("\", "/"))
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
-            pic6d = New Bitmap(pathOnly & "\themes\" & thPath & "\bs5.png")
-            pic6u = New Bitmap(pathOnly & "\themes\" & thPath & "\b5.png")
+            pic6d = New Bitmap((pathOnly & "\themes\" & thPath & "\bs5.png").Replace("\", "/"))
+            pic6u = New Bitmap((pathOnly & "\themes\" & thPath & "\b5.png").Replace("\", "/"))
         End If
 
         ' The "0" key is two cells wide, so row 4 holds only "0", the decimal key in column 2 and

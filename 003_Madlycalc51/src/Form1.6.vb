@@ -10,11 +10,6 @@ Imports System.Runtime.CompilerServices
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' Escape code passed to ExtEscapeSet by PowerOff and PowerOn.
-    ''' </summary>
-    Const SETPOWERMANAGEMENT As Integer = 6147&
-
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
             ' The strip height is taken from the orientation in effect when loading starts, before
@@ -159,7 +154,7 @@ Partial Public Class Form1
         Dim gr As Graphics
         Dim textFont As New Font("Courier New", shr, styleTXT)
         gr = Me.CreateGraphics()
-        bmp = New Bitmap(pathOnly & "\themes\" & thPath & "\ds4.png")
+        bmp = New Bitmap((pathOnly & "\themes\" & thPath & "\ds4.png").Replace("\", "/"))
         gr.DrawImage(bmp, 0, 0)
         Dim bigFont As Font
         Dim textSize As New SizeF
@@ -187,7 +182,7 @@ Partial Public Class Form1
             signText = "^"
         End If
         If permBit = 1 Then
-            signText = "nPI"
+            signText = "nPr"
         End If
         If combBit = 1 Then
             signText = "nCr"
@@ -223,7 +218,7 @@ Partial Public Class Form1
         End If
         ' The operator font scales with form width. For example a 480-wide form gives 480 / 25 =
         ' 19.2 points.
-        gr.DrawString(signText, New Font("Courier New", Me.Width / 25, styleTXT2), New SolidBrush(Color.FromArgb(CInt(colorDisplayARGB))), 10, 5)
+        gr.DrawString(signText, New Font("Courier New", CSng(Me.Width / 25), styleTXT2), New SolidBrush(Color.FromArgb(CInt(colorDisplayARGB))), 10, 5)
     End Sub
 
     Private Sub MenuItem3_Click(ByVal s As Object, ByVal e As EventArgs) Handles MenuItem3.Click
@@ -333,7 +328,7 @@ Partial Public Class Form1
         sign_Indicator = 1
     End Sub
 
-    Private Sub MenuItem13_Click(ByVal s As Object, ByVal e As EventArgs)
+    Private Sub MenuItem13_Click(ByVal s As Object, ByVal e As EventArgs) Handles MenuItem13.Click
         If displayText.Text.Length Then
             displayText.Text = Cosh(displayText.Text)
             displayText.Text = displayText.Text.Replace(".", chart)
@@ -344,7 +339,7 @@ Partial Public Class Form1
         sign_Indicator = 1
     End Sub
 
-    Private Sub MenuItem14_Click(ByVal s As Object, ByVal e As EventArgs)
+    Private Sub MenuItem14_Click(ByVal s As Object, ByVal e As EventArgs) Handles MenuItem14.Click
         If displayText.Text.Length Then
             displayText.Text = Tanh(displayText.Text)
             displayText.Text = displayText.Text.Replace(".", chart)
@@ -356,6 +351,45 @@ Partial Public Class Form1
     End Sub
 
 #Region "calc"
+
+    ''' <summary>
+    ''' Applies the pending operation to variable1 and the number on the display, shows the
+    ''' result and keeps it in variable1 for the next operation. With no operation pending it
+    ''' only takes the display's number into variable1.
+    ''' </summary>
+    Private Sub Calculate()
+        variable2 = CDbl(displayText.Text)
+        If addBit = 1 Then displayText.Text = variable1 + variable2
+        If subBit = 1 Then displayText.Text = variable1 - variable2
+        If multBit = 1 Then displayText.Text = variable1 * variable2
+        If divBit = 1 Then displayText.Text = variable1 / variable2
+        If modBit = 1 Then displayText.Text = variable1 Mod variable2
+        If powerBit = 1 Then displayText.Text = variable1 ^ variable2
+        If permBit = 1 Then displayText.Text = Factorial(variable1) / Factorial(variable1 - variable2)
+        If combBit = 1 Then displayText.Text = Factorial(variable1) / (Factorial(variable2) * Factorial(variable1 - variable2))
+        If andBit = 1 Then displayText.Text = variable1 And variable2
+        If orBit = 1 Then displayText.Text = variable1 Or variable2
+        If xorBit = 1 Then displayText.Text = variable1 Xor variable2
+        variable1 = CDbl(displayText.Text)
+    End Sub
+
+    ''' <summary>
+    ''' Clears every operator flag.
+    ''' </summary>
+    Private Sub reset_SignBits()
+        addBit = 0 : subBit = 0 : multBit = 0 : divBit = 0 : modBit = 0 : powerBit = 0
+        permBit = 0 : combBit = 0 : andBit = 0 : orBit = 0 : xorBit = 0
+    End Sub
+
+    ''' <summary>
+    ''' n! = 1 * 2 * ... * n; 0! and 1! are 1.
+    ''' </summary>
+    Function Factorial(ByVal n As Double) As Double
+        Factorial = 1
+        For i As Integer = 2 To n
+            Factorial *= i
+        Next
+    End Function
 
     ''' <summary>
     ''' CStr(0.5) is formatted with the current culture, so cutting the leading "0" and trailing "5"

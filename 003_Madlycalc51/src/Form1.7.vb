@@ -4,9 +4,6 @@ Imports Sensors
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    'keep screen on
-    Public Declare Sub SystemIdleTimerReset Lib "coredll" ()
-
     Private Sub Form1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         Dim TaskbarHeight As String
         Dim bounds As System.Drawing.Rectangle
@@ -173,10 +170,6 @@ Partial Public Class Form1
         Public MetaCycleOn As Integer
         Public MetaCycleOff As Integer
     End Class
-    Public Declare Function NLedGetDeviceInfo Lib "coredll.dll" ( _
-                                        ByVal nID As Integer, ByVal pOutput As NotifyLedCountInfo) As Boolean
-    Public Declare Function NLedSetDevice Lib "coredll.dll" ( _
-                                        ByVal nID As Integer, ByVal pOutput As NotifyLedSettingsInfo) As Boolean
     ''' <summary>
     ''' Returns False only when the LED count query fails; individual set calls are not checked.
     ''' </summary>
@@ -227,7 +220,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Panel2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub Panel2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Panel2.MouseUp
         fD = ""
         p2p()
     End Sub

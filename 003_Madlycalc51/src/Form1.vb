@@ -112,12 +112,12 @@ Partial Public Class Form1
     ''' полный путь к папки с приложением
     ''' </summary>
     ''' <remarks></remarks>
-    Private fullPath As String = System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase
+    Private fullPath As String = System.Reflection.Assembly.GetExecutingAssembly().Location
     ''' <summary>
     ''' полный путь к папки с приложением
     ''' </summary>
     ''' <remarks></remarks>
-    Private pathOnly As String = fullPath.Substring(0, fullPath.LastIndexOf("\"))
+    Private pathOnly As String = fullPath.Substring(0, fullPath.LastIndexOf(IO.Path.DirectorySeparatorChar))
     ''' <summary>
     ''' имя файла
     ''' </summary>
@@ -192,13 +192,13 @@ Partial Public Class Form1
     ''' стиль текста в кнопок
     ''' </summary>
     ''' <remarks></remarks>
-    Dim styleTXT As Integer = Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "style button", Nothing)
+    Dim styleTXT As FontStyle = Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "style button", Nothing)
 
     ''' <summary>
     ''' стиль текст на дисплей
     ''' </summary>
     ''' <remarks></remarks>
-    Dim styleTXT2 As Integer = Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "style display", Nothing)
+    Dim styleTXT2 As FontStyle = Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "style display", Nothing)
 
     ''' <summary>
     ''' Field initializers run in declaration order, so this must stay below he. For a

@@ -5,11 +5,11 @@ Imports System.Threading
 Imports Microsoft.WindowsMobile.Status
 Public Class Form2
 
-    Dim fullPath As String = System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase
+    Dim fullPath As String = System.Reflection.Assembly.GetExecutingAssembly().Location
     ''' <summary>
     ''' The folder holding the executable. All theme images are loaded from themes under it.
     ''' </summary>
-    Dim pathOnly As String = fullPath.Substring(0, fullPath.LastIndexOf("\"))
+    Dim pathOnly As String = fullPath.Substring(0, fullPath.LastIndexOf(IO.Path.DirectorySeparatorChar))
     Dim thPath As String = "t1\Other"
     Dim scr As Boolean = False
     Dim fD As String = ""
@@ -266,7 +266,7 @@ Public Class Form2
 
         font = New Drawing.Font("Courier New", shr, styleTXT)
         Dim Graphics As Graphics = Me.CreateGraphics
-        Dim bmp As New Bitmap(pathOnly & "\themes\" & thPath & "\ds4.png")
+        Dim bmp As New Bitmap((pathOnly & "\themes\" & thPath & "\ds4.png").Replace("\", "/"))
         Graphics.DrawImage(bmp, 0, 0) 'draw the image at co-ordinates 0,0
 
         Dim sf As New SizeF
@@ -319,8 +319,8 @@ Public Class Form2
 
         Dim XX As Integer
         Dim Graphics As Graphics = Panel1.CreateGraphics
-        Dim bmBS1 As New Bitmap(pathOnly & "\themes\" & thPath & "\bs1.png")
-        Dim bmb1 As New Bitmap(pathOnly & "\themes\" & thPath & "\b1.png")
+        Dim bmBS1 As New Bitmap((pathOnly & "\themes\" & thPath & "\bs1.png").Replace("\", "/"))
+        Dim bmb1 As New Bitmap((pathOnly & "\themes\" & thPath & "\b1.png").Replace("\", "/"))
 
         ' Portrait: a screen 240 wide gets Width/10, and every other width gets Width/22 because
         ' the second If's Else always runs. For example, 240/10 = 24.
@@ -350,13 +350,13 @@ Public Class Form2
         End If
 
         If SystemSettings.ScreenOrientation = 0 Or SystemSettings.ScreenOrientation = 2 Then
-            bmb1 = New Bitmap(pathOnly & "\themes\" & thPath & "\b1.png")
-            bmBS1 = New Bitmap(pathOnly & "\themes\" & thPath & "\bs1.png")
+            bmb1 = New Bitmap((pathOnly & "\themes\" & thPath & "\b1.png").Replace("\", "/"))
+            bmBS1 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs1.png").Replace("\", "/"))
         End If
 
         If SystemSettings.ScreenOrientation = 3 Or SystemSettings.ScreenOrientation = 1 Then
-            bmb1 = New Bitmap(pathOnly & "\themes\" & thPath & "\b2.png")
-            bmBS1 = New Bitmap(pathOnly & "\themes\" & thPath & "\bs2.png")
+            bmb1 = New Bitmap((pathOnly & "\themes\" & thPath & "\b2.png").Replace("\", "/"))
+            bmBS1 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs2.png").Replace("\", "/"))
         End If
 
         Dim bmb3, bmBS3, bmb4, bmBS4 As Bitmap
@@ -563,14 +563,14 @@ Public Class Form2
 
         Dim imageRec3 As New Rectangle(0, 0, div4wP1, div5hP1 * 2)
         If SystemSettings.ScreenOrientation = 0 Or SystemSettings.ScreenOrientation = 2 Then
-            bmb3 = New Bitmap(pathOnly & "\themes\" & thPath & "\bs3.png")
-            bmBS3 = New Bitmap(pathOnly & "\themes\" & thPath & "\b3.png")
+            bmb3 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs3.png").Replace("\", "/"))
+            bmBS3 = New Bitmap((pathOnly & "\themes\" & thPath & "\b3.png").Replace("\", "/"))
         End If
 
         If SystemSettings.ScreenOrientation = 3 Or SystemSettings.ScreenOrientation = 1 Then
 
-            bmb3 = New Bitmap(pathOnly & "\themes\" & thPath & "\b6.png")
-            bmBS3 = New Bitmap(pathOnly & "\themes\" & thPath & "\bs6.png")
+            bmb3 = New Bitmap((pathOnly & "\themes\" & thPath & "\b6.png").Replace("\", "/"))
+            bmBS3 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs6.png").Replace("\", "/"))
         End If
 
         If fD = "" Then
@@ -586,13 +586,13 @@ Public Class Form2
 
         Dim imageRec4 As New Rectangle(0, 0, div4wP1 * 2, div5hP1)
         If SystemSettings.ScreenOrientation = 0 Or SystemSettings.ScreenOrientation = 2 Then
-            bmb4 = New Bitmap(pathOnly & "\themes\" & thPath & "\bs4.png")
-            bmBS4 = New Bitmap(pathOnly & "\themes\" & thPath & "\b4.png")
+            bmb4 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs4.png").Replace("\", "/"))
+            bmBS4 = New Bitmap((pathOnly & "\themes\" & thPath & "\b4.png").Replace("\", "/"))
         End If
 
         If SystemSettings.ScreenOrientation = 3 Or SystemSettings.ScreenOrientation = 1 Then
-            bmb4 = New Bitmap(pathOnly & "\themes\" & thPath & "\bs5.png")
-            bmBS4 = New Bitmap(pathOnly & "\themes\" & thPath & "\b5.png")
+            bmb4 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs5.png").Replace("\", "/"))
+            bmBS4 = New Bitmap((pathOnly & "\themes\" & thPath & "\b5.png").Replace("\", "/"))
 
         End If
         'IF

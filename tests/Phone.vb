@@ -1,0 +1,88 @@
+Imports System.Reflection
+Imports Microsoft.Win32
+Imports Microsoft.WindowsCE.Forms
+
+''' <summary>
+''' Drives the programs as a user of the phone does: taps where their MouseDown handlers read
+''' MousePosition, keys, and the settings in the registry. Each test class starts from no
+''' settings and the portrait screen.
+''' </summary>
+Public MustInherit Class PhoneTest
+    Implements IDisposable
+
+    Public Const SettingsKey As String = "HKEY_CURRENT_USER\Software\madly calc\calc"
+    Protected ReadOnly Opened As New List(Of Form)
+
+    Protected Sub New()
+        Registry.CurrentUser.DeleteSubKeyTree("Software\madly calc", False)
+        SystemSettings.ScreenOrientation = ScreenOrientation.Angle0
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each f As Form In Opened
+            f.Dispose()
+        Next
+        SystemSettings.ScreenOrientation = ScreenOrientation.Angle0
+    End Sub
+
+    Protected Shared Sub Setting(name As String, value As Object)
+        Registry.SetValue(SettingsKey, name, value)
+    End Sub
+
+    Protected Function Open(Of T As {Form, New})() As T
+        Dim f As New T()
+        Opened.Add(f)
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    ''' <summary>The display band's height: an eighth of the screen.</summary>
+    Protected Shared ReadOnly Property Band As Integer
+        Get
+            Return CInt(Screen.PrimaryScreen.Bounds.Height / 8)
+        End Get
+    End Property
+
+    ''' <summary>Taps a cell of a 4 by 5 grid whose rows are rowHeight high, below the band.</summary>
+    Protected Shared Sub TapCell(target As Control, left As Double, colWidth As Double, rowHeight As Double, col As Double, row As Double)
+        Dim top As Integer = Screen.PrimaryScreen.Bounds.Height - Screen.PrimaryScreen.WorkingArea.Height
+        Tap(target, CInt(left + colWidth * (col + 0.5)), CInt(top + Band + rowHeight * (row + 0.5)))
+    End Sub
+
+    Protected Shared Sub Tap(target As Control, x As Integer, y As Integer)
+        Press(target, x, y)
+        Release(target, x, y)
+    End Sub
+
+    Protected Shared Sub Press(target As Control, x As Integer, y As Integer)
+        Cursor.Position = New Point(x, y)
+        Raise(target, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+    End Sub
+
+    Protected Shared Sub Release(target As Control, x As Integer, y As Integer)
+        Cursor.Position = New Point(x, y)
+        Raise(target, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+    End Sub
+
+    ''' <summary>A menu item of the form by its name.</summary>
+    Protected Shared Function Item(f As Form, name As String) As MenuItem
+        Return CType(f.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(f), MenuItem)
+    End Function
+
+    Protected Shared Sub Key(target As Control, code As Keys)
+        Raise(target, "OnKeyDown", New KeyEventArgs(code))
+    End Sub
+
+    Protected Shared Sub Raise(target As Object, method As String, args As EventArgs)
+        Dim m As MethodInfo = Nothing
+        Dim t As Type = target.GetType()
+        While m Is Nothing
+            m = t.GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.DeclaredOnly)
+            t = t.BaseType
+        End While
+        m.Invoke(target, New Object() {args})
+        Application.DoEvents()
+    End Sub
+
+End Class
