@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Runtime.InteropServices
 Imports Microsoft.Win32
 Imports Microsoft.WindowsCE.Forms
 
@@ -73,6 +74,31 @@ Public MustInherit Class PhoneTest
     Protected Shared Sub Key(target As Control, code As Keys)
         Raise(target, "OnKeyDown", New KeyEventArgs(code))
     End Sub
+
+    <DllImport("libc", EntryPoint:="dup")> Private Shared Function dup(fd As Integer) As Integer
+    End Function
+    <DllImport("libc", EntryPoint:="dup2")> Private Shared Function dup2(fd As Integer, target As Integer) As Integer
+    End Function
+    <DllImport("libc", EntryPoint:="open")> Private Shared Function open(path As String, flags As Integer) As Integer
+    End Function
+    <DllImport("libc", EntryPoint:="close")> Private Shared Function close(fd As Integer) As Integer
+    End Function
+
+    ''' <summary>Runs action and returns what the coredll stand-in printed to stderr meanwhile.</summary>
+    Protected Shared Function PhoneLog(action As Action) As String
+        Dim path As String = IO.Path.GetTempFileName()
+        Dim saved As Integer = dup(2)
+        Dim fd As Integer = open(path, 1)
+        dup2(fd, 2)
+        close(fd)
+        Try
+            action()
+        Finally
+            dup2(saved, 2)
+            close(saved)
+        End Try
+        Return IO.File.ReadAllText(path)
+    End Function
 
     Protected Shared Sub Raise(target As Object, method As String, args As EventArgs)
         Dim m As MethodInfo = Nothing

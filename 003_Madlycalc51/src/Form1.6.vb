@@ -426,7 +426,7 @@ Partial Public Class Form1
 
     Private Sub Form1_KeyDown(ByVal s As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
 
-        ' don starts False, so the first End press calls PowerOn and the second calls PowerOff.
+        ' don starts True, so the first End press calls PowerOff and the second calls PowerOn.
         ' Return stops the same key from reaching the digit and operator checks below.
         If e.KeyCode = Keys.End Then
             If don = True Then PowerOff() : don = False : Return
@@ -632,7 +632,7 @@ Partial Public Class Form1
 
 #End Region
 
-    Private Sub Panel2_GotFocus(ByVal s As Object, ByVal e As EventArgs)
+    Private Sub Panel2_GotFocus(ByVal s As Object, ByVal e As EventArgs) Handles Panel2.GotFocus
     End Sub
 
 End Class

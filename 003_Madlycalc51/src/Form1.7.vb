@@ -51,7 +51,7 @@ Partial Public Class Form1
         vibra()
     End Sub
 
-    Private Sub MenuItem18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem18_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem18.Click
         Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = Microsoft.WindowsCE.Forms.ScreenOrientation.Angle0
         flag()
         MenuItem18.Checked = True
@@ -68,40 +68,40 @@ Partial Public Class Form1
         MenuItem21.Checked = False
     End Sub
 
-    Private Sub MenuItem19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem19_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem19.Click
         Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = Microsoft.WindowsCE.Forms.ScreenOrientation.Angle90
         flag()
         MenuItem19.Checked = True
         vibra()
     End Sub
 
-    Private Sub MenuItem20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem20.Click
         Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = Microsoft.WindowsCE.Forms.ScreenOrientation.Angle180
         flag()
         MenuItem20.Checked = True
         vibra()
     End Sub
 
-    Private Sub MenuItem21_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem21_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem21.Click
         Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = Microsoft.WindowsCE.Forms.ScreenOrientation.Angle270
         flag()
         MenuItem21.Checked = True
         vibra()
     End Sub
 
-    Private Sub MenuItem23_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem23_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem23.Click
         Clipboard.SetDataObject(displayText.Text)
         vibra()
     End Sub
 
-    Private Sub MenuItem24_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem24_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem24.Click
         ' The text is copied before clearing so the cut value is not lost.
         Clipboard.SetDataObject(displayText.Text)
         displayText.Text = ""
         vibra()
     End Sub
 
-    Private Sub MenuItem25_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem25_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem25.Click
         Dim iData As IDataObject
         iData = Clipboard.GetDataObject
         If iData.GetDataPresent(DataFormats.Text) Then
@@ -158,9 +158,11 @@ Partial Public Class Form1
     ''' The field order and types form the layout handed to the native call, so fields must not be
     ''' reordered.
     ''' </summary>
+    <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential)> _
     Public Class NotifyLedCountInfo
         Public cLeds As Integer
     End Class
+    <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential)> _
     Public Class NotifyLedSettingsInfo
         Public LedNum As Integer
         Public OffOnBlink As Integer
@@ -181,7 +183,7 @@ Partial Public Class Form1
             iCount = m_ledCountInfo.cLeds
             m_settings.OffOnBlink = stat
             For i As Integer = 0 To iCount - 1
-                m_settings.MetaCycleOn = i
+                m_settings.LedNum = i
                 NLedSetDevice(2, m_settings)
             Next
         Else
@@ -190,7 +192,7 @@ Partial Public Class Form1
         Return True
     End Function
 
-    Private Sub MenuItem28_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem28_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem28.Click
         ' Only portrait angles 0 and 2 toggle the panels; angles 1 and 3 are ignored.
         If Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = 3 Or Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = 1 Then
         Else
@@ -225,7 +227,7 @@ Partial Public Class Form1
         p2p()
     End Sub
 
-    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         Dim g As GVector, x, y, z
         ' This local gSensor shadows the Integer field of the same name; the field is untouched
         ' here.
@@ -253,7 +255,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub MenuItem27_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem27_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem27.Click
         If MenuItem27.Checked = False Then
             MenuItem27.Checked = True
             ' Timer2 is enabled only when gSensor is 0; otherwise Timer1 already resets the idle
@@ -269,7 +271,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Timer2_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Timer2_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer2.Tick
         SystemIdleTimerReset()
     End Sub
 
@@ -332,7 +334,7 @@ Partial Public Class Form1
         nText()
     End Sub
 
-    Private Sub MenuItem40_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem40_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem40.Click
         about.Show()
         about.Focus()
     End Sub
@@ -341,7 +343,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub MenuItem16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
         ' Launch failures are swallowed, so a missing helper program does nothing.
         Try
             Process.Start(pathOnly & "\" & "mns.exe", CStr(1))
@@ -349,7 +351,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub MenuItem32_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem32_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem32.Click
         Try
             Process.Start(pathOnly & "\" & "setting.exe", CStr(1))
         Catch ex As Exception

@@ -6,6 +6,7 @@ Public Class about
 
     Public Sub New()
         Text = "О программе"
+        ClientSize = New Size(200, 60)
         Dim info As New Label()
         info.Dock = DockStyle.Fill
         info.TextAlign = ContentAlignment.MiddleCenter
