@@ -21,8 +21,8 @@ Public Class Form2
     Dim he As Integer = Screen.PrimaryScreen.Bounds.Height / 8
     Dim colorARGB As String = Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "color button", Nothing)
     Dim colorDisplayARGB As String = Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "color display", Nothing)
-    Dim styleTXT As Integer = Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "style button", Nothing)
-    Dim styleTXT2 As Integer = Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "style display", Nothing)
+    Dim styleTXT As FontStyle = Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "style button", Nothing)
+    Dim styleTXT2 As FontStyle = Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "style display", Nothing)
     Dim shr As Integer = he / 2
     Dim an As String
     Dim vib As Integer = 0
@@ -39,6 +39,7 @@ Public Class Form2
     Public Declare Function NLedGetDeviceInfo Lib "coredll.dll" Alias "NLedGetDeviceInfo" (ByVal nID As Integer, ByVal pOutput As NotifyLedCountInfo) As Boolean
     Public Declare Function NLedSetDevice Lib "coredll.dll" Alias "NLedSetDevice" (ByVal nID As Integer, ByVal pOutput As NotifyLedSettingsInfo) As Boolean
 
+    <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential)> _
     Class NotifyLedSettingsInfo
         Public LedNum As Integer
         Public OffOnBlink As Integer
@@ -49,6 +50,7 @@ Public Class Form2
         Public MetaCycleOff As Integer
     End Class
 
+    <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential)> _
     Class NotifyLedCountInfo
         Public cLeds As Integer
     End Class
@@ -64,6 +66,10 @@ Public Class Form2
 
 #End Region
 #Region "Load"
+
+    Public Shared Sub Main()
+        Application.Run(My.Forms.Form2)
+    End Sub
 
     Private Sub Form2_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
@@ -361,12 +367,11 @@ Public Class Form2
 
         Dim bmb3, bmBS3, bmb4, bmBS4 As Bitmap
 
-        ' The keypad is a 4 by 5 grid over Panel1. The cell size is stored as a String and turned
-        ' back into a number wherever it is used. For example, a panel 240 wide and 280 high gives
+        ' The keypad is a 4 by 5 grid over Panel1. For example, a panel 240 wide and 280 high gives
         ' cells of 60 by 56.
-        Dim div4wP1 As String = ((Panel1.Width) / 4)
+        Dim div4wP1 As Single = ((Panel1.Width) / 4)
 
-        Dim div5hP1 As String = ((Panel1.Height) / 5)
+        Dim div5hP1 As Single = ((Panel1.Height) / 5)
 
         Dim imageRec1 As New Rectangle(0, 0, div4wP1, div5hP1)
 
@@ -619,34 +624,34 @@ Public Class Form2
         End If
 
         If opt = 0 Then
-            f1.DrawString("dec", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("oct", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("bin", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("dec", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("oct", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("bin", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
             ' The active base is marked with a bullet (U+2022) and drawn in black. The other base
             ' labels use the button colour at half the digit size.
-            f1.DrawString(ChrW(8226) & "hex", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.Black), (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString(ChrW(8226) & "hex", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.Black), (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
         End If
 
         If opt = 1 Then
-            f1.DrawString("hex", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("oct", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("bin", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString(ChrW(8226) & "dec", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.Black), (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("hex", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("oct", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("bin", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString(ChrW(8226) & "dec", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.Black), (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
         End If
 
         If opt = 2 Then
-            f1.DrawString("hex", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("dec", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("bin", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString(ChrW(8226) & "oct", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.Black), (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("hex", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("dec", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("bin", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString(ChrW(8226) & "oct", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.Black), (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
         End If
 
 
         If opt = 3 Then
-            f1.DrawString("hex", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("dec", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("oct", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString(ChrW(8226) & "bin", New Font("Courier New", (XX / 2), styleTXT), New SolidBrush(Color.Black), (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("hex", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("dec", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("oct", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString(ChrW(8226) & "bin", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.Black), (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
 
         End If
 
@@ -862,7 +867,7 @@ Public Class Form2
         End If
 
         Try
-            Dim m As New pr
+            Dim m As New NumberConverter
             ' Each base key first reads the text in the base set by the current opt and then
             ' stores the new opt, so opt must only change after the call. The number passed after
             ' the text follows opt: 0 with 16, 1 with 10, 2 with 8, 3 with 2. The second number is
@@ -874,16 +879,16 @@ Public Class Form2
                     ' An empty display skips the call, so the base key then only switches opt.
                     If displayText.Text <> "" Then
                         If opt = 1 Then
-                            displayText.Text = m.pr(displayText.Text, 10, 16)
+                            displayText.Text = m.ConvertBase(displayText.Text, 10, 16)
                         End If
                         If opt = 0 Then
-                            displayText.Text = m.pr(displayText.Text, 16, 16)
+                            displayText.Text = m.ConvertBase(displayText.Text, 16, 16)
                         End If
                         If opt = 2 Then
-                            displayText.Text = m.pr(displayText.Text, 8, 16)
+                            displayText.Text = m.ConvertBase(displayText.Text, 8, 16)
                         End If
                         If opt = 3 Then
-                            displayText.Text = m.pr(displayText.Text, 2, 16)
+                            displayText.Text = m.ConvertBase(displayText.Text, 2, 16)
                         End If
 
                     End If
@@ -904,16 +909,16 @@ Public Class Form2
 
                     If displayText.Text <> "" Then
                         If opt = 1 Then
-                            displayText.Text = m.pr(displayText.Text, 10, 10)
+                            displayText.Text = m.ConvertBase(displayText.Text, 10, 10)
                         End If
                         If opt = 0 Then
-                            displayText.Text = m.pr(displayText.Text, 16, 10)
+                            displayText.Text = m.ConvertBase(displayText.Text, 16, 10)
                         End If
                         If opt = 2 Then
-                            displayText.Text = m.pr(displayText.Text, 8, 10)
+                            displayText.Text = m.ConvertBase(displayText.Text, 8, 10)
                         End If
                         If opt = 3 Then
-                            displayText.Text = m.pr(displayText.Text, 2, 10)
+                            displayText.Text = m.ConvertBase(displayText.Text, 2, 10)
                         End If
                     End If
                     p1p()
@@ -930,16 +935,16 @@ Public Class Form2
 
                     If displayText.Text <> "" Then
                         If opt = 1 Then
-                            displayText.Text = m.pr(displayText.Text, 10, 8)
+                            displayText.Text = m.ConvertBase(displayText.Text, 10, 8)
                         End If
                         If opt = 0 Then
-                            displayText.Text = m.pr(displayText.Text, 16, 8)
+                            displayText.Text = m.ConvertBase(displayText.Text, 16, 8)
                         End If
                         If opt = 2 Then
-                            displayText.Text = m.pr(displayText.Text, 8, 8)
+                            displayText.Text = m.ConvertBase(displayText.Text, 8, 8)
                         End If
                         If opt = 3 Then
-                            displayText.Text = m.pr(displayText.Text, 2, 8)
+                            displayText.Text = m.ConvertBase(displayText.Text, 2, 8)
                         End If
 
                     End If
@@ -958,16 +963,16 @@ Public Class Form2
 
                     If displayText.Text <> "" Then
                         If opt = 1 Then
-                            displayText.Text = m.pr(displayText.Text, 10, 2)
+                            displayText.Text = m.ConvertBase(displayText.Text, 10, 2)
                         End If
                         If opt = 0 Then
-                            displayText.Text = m.pr(displayText.Text, 16, 2)
+                            displayText.Text = m.ConvertBase(displayText.Text, 16, 2)
                         End If
                         If opt = 2 Then
-                            displayText.Text = m.pr(displayText.Text, 8, 2)
+                            displayText.Text = m.ConvertBase(displayText.Text, 8, 2)
                         End If
                         If opt = 3 Then
-                            displayText.Text = m.pr(displayText.Text, 2, 2)
+                            displayText.Text = m.ConvertBase(displayText.Text, 2, 2)
                         End If
                     End If
 
@@ -1025,10 +1030,10 @@ Public Class Form2
             Dim ledInfo As NotifyLedSettingsInfo = New NotifyLedSettingsInfo()
             ledInfo.OffOnBlink = stat
             Dim i As Integer
-            ' Sends the same settings once for every index from 0 up to one less than the count,
-            ' so a count of 0 sends nothing.
+            ' Sends the settings to every LED from 0 up to one less than the count, so a count of
+            ' 0 sends nothing.
             For i = 0 To cLeds - 1
-                ledInfo.MetaCycleOn = i
+                ledInfo.LedNum = i
                 NLedSetDevice(NLED_SETTINGS_INFO_ID, ledInfo)
             Next
         Else
