@@ -128,6 +128,15 @@ Public Class CalculatorFeatureTests
         Assert.Contains("display power 1 (on)", PhoneLog(Sub() Key(f, Keys.End)))
     End Sub
 
+    <Theory>
+    <InlineData("MenuItem16", "mns.exe")>
+    <InlineData("MenuItem32", "setting.exe")>
+    Public Sub ContextMenuStartsTheProgramBesideIt(name As String, program As String)
+        Dim f = Open(Of Form1)()
+        Item(f, name).PerformClick()
+        Assert.True(Started(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(Form1).Assembly.Location), program)))
+    End Sub
+
     <Fact>
     Public Sub AboutShowsTheProgramAndVersion()
         Dim f = Open(Of Form1)()

@@ -100,6 +100,30 @@ Public MustInherit Class PhoneTest
         Return IO.File.ReadAllText(path)
     End Function
 
+    ''' <summary>
+    ''' Whether a process whose command line holds program starts within ten seconds and is still
+    ''' running five seconds later, as a program that shows its window is; then ends it.
+    ''' </summary>
+    Protected Shared Function Started(program As String) As Boolean
+        Dim deadline As Date = Date.Now.AddSeconds(10)
+        Do
+            For Each p As Process In Process.GetProcesses()
+                Dim commandLine As String = ""
+                Try
+                    commandLine = IO.File.ReadAllText("/proc/" & p.Id & "/cmdline")
+                Catch ex As IO.IOException
+                End Try
+                If commandLine.Contains(program) Then
+                    Dim running As Boolean = Not p.WaitForExit(5000)
+                    If running Then p.Kill()
+                    Return running
+                End If
+            Next
+            Threading.Thread.Sleep(200)
+        Loop While Date.Now < deadline
+        Return False
+    End Function
+
     Protected Shared Sub Raise(target As Object, method As String, args As EventArgs)
         Dim m As MethodInfo = Nothing
         Dim t As Type = target.GetType()

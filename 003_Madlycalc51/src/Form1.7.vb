@@ -346,14 +346,14 @@ Partial Public Class Form1
     Private Sub MenuItem16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
         ' Launch failures are swallowed, so a missing helper program does nothing.
         Try
-            Process.Start(pathOnly & "\" & "mns.exe", CStr(1))
+            Process.Start(IO.Path.Combine(pathOnly, "mns.exe"), CStr(1))
         Catch ex As Exception
         End Try
     End Sub
 
     Private Sub MenuItem32_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem32.Click
         Try
-            Process.Start(pathOnly & "\" & "setting.exe", CStr(1))
+            Process.Start(IO.Path.Combine(pathOnly, "setting.exe"), CStr(1))
         Catch ex As Exception
         End Try
     End Sub
