@@ -147,4 +147,32 @@ Public Class CalculatorFeatureTests
         Assert.Contains("Madlycalc51 1.0.0.0", about.Controls(0).Text)
     End Sub
 
+    <Fact>
+    Public Sub ColourSettingsTakeEffectAtStart()
+        Setting("color display", Color.Red.ToArgb())
+        Setting("color button", Color.Blue.ToArgb())
+        Dim f = Open(Of Form1)()
+        f.Location = Point.Empty
+        Key(f, Keys.D8)
+        Key(f, Keys.D8)
+        Assert.True(Shows(f, New Rectangle(0, 0, f.ClientSize.Width, Band), Color.Red))
+        Assert.True(Shows(f.Panel1, f.Panel1.ClientRectangle, Color.Blue))
+    End Sub
+
+    ''' <summary>Whether any pixel of the area of target on the screen has the colour.</summary>
+    Private Shared Function Shows(target As Control, area As Rectangle, colour As Color) As Boolean
+        Dim onScreen As Rectangle = Rectangle.Intersect(target.RectangleToScreen(area), Screen.PrimaryScreen.Bounds)
+        Using shot As New Bitmap(onScreen.Width, onScreen.Height)
+            Using g As Graphics = Graphics.FromImage(shot)
+                g.CopyFromScreen(onScreen.Location, Point.Empty, onScreen.Size)
+            End Using
+            For x As Integer = 0 To shot.Width - 1
+                For y As Integer = 0 To shot.Height - 1
+                    If shot.GetPixel(x, y).ToArgb() = colour.ToArgb() Then Return True
+                Next
+            Next
+        End Using
+        Return False
+    End Function
+
 End Class
