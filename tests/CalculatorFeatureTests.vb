@@ -159,20 +159,4 @@ Public Class CalculatorFeatureTests
         Assert.True(Shows(f.Panel1, f.Panel1.ClientRectangle, Color.Blue))
     End Sub
 
-    ''' <summary>Whether any pixel of the area of target on the screen has the colour.</summary>
-    Private Shared Function Shows(target As Control, area As Rectangle, colour As Color) As Boolean
-        Dim onScreen As Rectangle = Rectangle.Intersect(target.RectangleToScreen(area), Screen.PrimaryScreen.Bounds)
-        Using shot As New Bitmap(onScreen.Width, onScreen.Height)
-            Using g As Graphics = Graphics.FromImage(shot)
-                g.CopyFromScreen(onScreen.Location, Point.Empty, onScreen.Size)
-            End Using
-            For x As Integer = 0 To shot.Width - 1
-                For y As Integer = 0 To shot.Height - 1
-                    If shot.GetPixel(x, y).ToArgb() = colour.ToArgb() Then Return True
-                Next
-            Next
-        End Using
-        Return False
-    End Function
-
 End Class

@@ -43,6 +43,14 @@ Public Class ConverterTests
     End Sub
 
     <Fact>
+    Public Sub RefusedKeysAreDrawnGrey()
+        Dim f = Open(Of Form2)()
+        Assert.False(Shows(f.Panel1, f.Panel1.ClientRectangle, Color.DarkGray))
+        Taps(f, "bin")
+        Assert.True(Shows(f.Panel1, f.Panel1.ClientRectangle, Color.DarkGray))
+    End Sub
+
+    <Fact>
     Public Sub SwipeOnTheBandDeletesOrClears()
         Dim f = Open(Of Form2)()
         Taps(f, "1", "2", "3")

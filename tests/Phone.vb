@@ -124,6 +124,22 @@ Public MustInherit Class PhoneTest
         Return False
     End Function
 
+    ''' <summary>Whether any pixel of the area of target on the screen has the colour.</summary>
+    Protected Shared Function Shows(target As Control, area As Rectangle, colour As Color) As Boolean
+        Dim onScreen As Rectangle = Rectangle.Intersect(target.RectangleToScreen(area), Screen.PrimaryScreen.Bounds)
+        Using shot As New Bitmap(onScreen.Width, onScreen.Height)
+            Using g As Graphics = Graphics.FromImage(shot)
+                g.CopyFromScreen(onScreen.Location, Point.Empty, onScreen.Size)
+            End Using
+            For x As Integer = 0 To shot.Width - 1
+                For y As Integer = 0 To shot.Height - 1
+                    If shot.GetPixel(x, y).ToArgb() = colour.ToArgb() Then Return True
+                Next
+            Next
+        End Using
+        Return False
+    End Function
+
     Protected Shared Sub Raise(target As Object, method As String, args As EventArgs)
         Dim m As MethodInfo = Nothing
         Dim t As Type = target.GetType()
