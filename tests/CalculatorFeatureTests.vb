@@ -142,9 +142,7 @@ Public Class CalculatorFeatureTests
         Dim f = Open(Of Form1)()
         Item(f, "MenuItem40").PerformClick()
         Application.DoEvents()
-        Dim about As Form = Application.OpenForms.Cast(Of Form)().Single(Function(w) w.Text = "О программе")
-        Opened.Add(about)
-        Assert.Contains("Madlycalc51 1.0.0.0", about.Controls(0).Text)
+        Assert.Contains("Madlycalc51 1.0.0.0", AboutWindow().Controls(0).Text)
     End Sub
 
     <Fact>

@@ -20,10 +20,9 @@ Public Class CalculatorTests
 
     ''' <summary>Taps keys of the keypad or the extended panel, or the menu item named, in turn.</summary>
     Private Shared Sub Taps(f As Form1, keys As String)
-        Dim landscape As Boolean = SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270
         For Each k As String In keys.Split(" "c)
             If Keypad.ContainsKey(k) Then
-                TapCell(f.Panel1, If(landscape, f.Width / 2, 0), f.Panel1.Width / 4, f.Panel1.Height / 5, Keypad(k).X, Keypad(k).Y)
+                TapKeypad(f, f.Panel1, Keypad(k).X, Keypad(k).Y)
             ElseIf Extended.ContainsKey(k) Then
                 TapCell(f.Panel2, 0, f.Panel2.Width / 4, f.Panel1.Height / 5, Extended(k).X, Extended(k).Y)
             Else

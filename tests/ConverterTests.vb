@@ -1,5 +1,4 @@
 Imports mns
-Imports Microsoft.WindowsCE.Forms
 
 Public Class ConverterTests
     Inherits PhoneTest
@@ -9,10 +8,9 @@ Public Class ConverterTests
 
     ''' <summary>Taps the keys named: a digit or letter, or a base key (hex, dec, oct, bin).</summary>
     Private Shared Sub Taps(f As Form2, ParamArray names() As String)
-        Dim landscape As Boolean = SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270
         For Each name In names
             Dim i As Integer = If(name.Length = 1, Keys.IndexOf(name), 16 + Array.IndexOf(Bases, name))
-            TapCell(f.Panel1, If(landscape, f.Width / 2, 0), f.Panel1.Width / 4, f.Panel1.Height / 5, i Mod 4, i \ 4)
+            TapKeypad(f, f.Panel1, i Mod 4, i \ 4)
         Next
     End Sub
 
@@ -88,9 +86,7 @@ Public Class ConverterTests
         Dim f = Open(Of Form2)()
         Item(f, "MenuItem8").PerformClick()
         Application.DoEvents()
-        Dim about As Form = Application.OpenForms.Cast(Of Form)().Single(Function(w) w.Text = "О программе")
-        Opened.Add(about)
-        Assert.Contains("mns 1.0.0.0", about.Controls(0).Text)
+        Assert.Contains("mns 1.0.0.0", AboutWindow().Controls(0).Text)
     End Sub
 
     <Fact>

@@ -51,6 +51,22 @@ Public MustInherit Class PhoneTest
         Tap(target, CInt(left + colWidth * (col + 0.5)), CInt(top + Band + rowHeight * (row + 0.5)))
     End Sub
 
+    ''' <summary>
+    ''' Taps a key of a program's keypad (Panel1), which the program puts on the right half of
+    ''' the form in landscape.
+    ''' </summary>
+    Protected Shared Sub TapKeypad(f As Form, keypad As Control, col As Double, row As Double)
+        Dim landscape As Boolean = SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270
+        TapCell(keypad, If(landscape, f.Width / 2, 0), keypad.Width / 4, keypad.Height / 5, col, row)
+    End Sub
+
+    ''' <summary>The open О программе window; the test closes it at its end.</summary>
+    Protected Function AboutWindow() As Form
+        Dim about As Form = Application.OpenForms.Cast(Of Form)().Single(Function(w) w.Text = "О программе")
+        Opened.Add(about)
+        Return about
+    End Function
+
     Protected Shared Sub Tap(target As Control, x As Integer, y As Integer)
         Press(target, x, y)
         Release(target, x, y)
