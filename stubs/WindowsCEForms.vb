@@ -1,6 +1,7 @@
 ' Stand-in for the phone's Microsoft.WindowsCE.Forms: the screen orientation setting.
 ' Turning the screen between portrait and landscape swaps the width and height of every
-' open form, as the phone does, so that each form's Resize handler lays it out again.
+' open form's client area (on the phone, the form itself), so that each form's Resize handler
+' lays it out again.
 Namespace Microsoft.WindowsCE.Forms
 
     Public Enum ScreenOrientation
@@ -22,7 +23,7 @@ Namespace Microsoft.WindowsCE.Forms
                 angle = value
                 If turned Then
                     For Each f As Form In Application.OpenForms
-                        f.Size = New Size(f.Height, f.Width)
+                        f.ClientSize = New Size(f.ClientSize.Height, f.ClientSize.Width)
                     Next
                 End If
             End Set

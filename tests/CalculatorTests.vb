@@ -22,9 +22,9 @@ Public Class CalculatorTests
     Private Shared Sub Taps(f As Form1, keys As String)
         For Each k As String In keys.Split(" "c)
             If Keypad.ContainsKey(k) Then
-                TapKeypad(f, f.Panel1, Keypad(k).X, Keypad(k).Y)
+                TapKeypad(f.Panel1, Keypad(k).X, Keypad(k).Y)
             ElseIf Extended.ContainsKey(k) Then
-                TapCell(f.Panel2, 0, f.Panel2.Width / 4, f.Panel1.Height / 5, Extended(k).X, Extended(k).Y)
+                TapCell(f.Panel2, f.Panel2.Width / 4, f.Panel1.Height / 5, Extended(k).X, Extended(k).Y)
             Else
                 Item(f, k).PerformClick()
             End If
@@ -85,7 +85,7 @@ Public Class CalculatorTests
     Public Sub SwipeOnTheBandDeletesOrClears()
         Dim f = Open(Of Form1)()
         Taps(f, "1 2 3")
-        Dim y As Integer = Band \ 2
+        Dim y As Integer = Band - 2
         Press(f, 100, y) : Release(f, 130, y)
         Assert.Equal("12", f.displayText.Text)
         Press(f, 100, y) : Release(f, 110, y)
@@ -112,12 +112,12 @@ Public Class CalculatorTests
     End Sub
 
     <Theory>
-    <InlineData("1 2 and 1 0 *", "8")>
-    <InlineData("1 2 or 3 *", "15")>
-    <InlineData("1 2 xor 1 0 *", "6")>
+    <InlineData("1 2 and 1 0 /", "8")>
+    <InlineData("1 2 or 3 /", "15")>
+    <InlineData("1 2 xor 1 0 /", "6")>
     <InlineData("5 not", "-6")>
-    <InlineData("6 nCr 2 *", "15")>
-    <InlineData("5 nPr 2 *", "20")>
+    <InlineData("6 nCr 2 /", "15")>
+    <InlineData("5 nPr 2 /", "20")>
     <InlineData("1 In", "0")>
     <InlineData("1 0 0 lg", "2")>
     <InlineData("2 . 5 Floor", "2")>

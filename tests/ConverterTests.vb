@@ -10,7 +10,7 @@ Public Class ConverterTests
     Private Shared Sub Taps(f As Form2, ParamArray names() As String)
         For Each name In names
             Dim i As Integer = If(name.Length = 1, Keys.IndexOf(name), 16 + Array.IndexOf(Bases, name))
-            TapKeypad(f, f.Panel1, i Mod 4, i \ 4)
+            TapKeypad(f.Panel1, i Mod 4, i \ 4)
         Next
     End Sub
 
@@ -52,7 +52,7 @@ Public Class ConverterTests
     Public Sub SwipeOnTheBandDeletesOrClears()
         Dim f = Open(Of Form2)()
         Taps(f, "1", "2", "3")
-        Dim y As Integer = Band \ 2
+        Dim y As Integer = Band - 2
         Press(f, 100, y) : Release(f, 130, y)
         Assert.Equal("12", f.displayText.Text)
         Press(f, 130, y) : Release(f, 100, y)

@@ -4,8 +4,8 @@ Imports Microsoft.Win32
 Imports Microsoft.WindowsCE.Forms
 
 ''' <summary>
-''' Drives the programs as a user of the phone does: taps where their MouseDown handlers read
-''' MousePosition, keys, and the settings in the registry. Each test class starts from no
+''' Drives the programs as a user of the phone does: taps where the keys are drawn on the screen
+''' (their MouseDown handlers read MousePosition), keys, and the settings in the registry. Each test class starts from no
 ''' settings and the portrait screen.
 ''' </summary>
 Public MustInherit Class PhoneTest
@@ -45,19 +45,17 @@ Public MustInherit Class PhoneTest
         End Get
     End Property
 
-    ''' <summary>Taps a cell of a 4 by 5 grid whose rows are rowHeight high, below the band.</summary>
-    Protected Shared Sub TapCell(target As Control, left As Double, colWidth As Double, rowHeight As Double, col As Double, row As Double)
-        Dim top As Integer = Screen.PrimaryScreen.Bounds.Height - Screen.PrimaryScreen.WorkingArea.Height
-        Tap(target, CInt(left + colWidth * (col + 0.5)), CInt(top + Band + rowHeight * (row + 0.5)))
+    ''' <summary>
+    ''' Taps a cell of a grid on target, colWidth wide and rowHeight high, near its lower edge,
+    ''' where a shift of the keys' bounds shows first.
+    ''' </summary>
+    Protected Shared Sub TapCell(target As Control, colWidth As Double, rowHeight As Double, col As Double, row As Double)
+        Tap(target, CInt(colWidth * (col + 0.5)), CInt(rowHeight * (row + 1)) - 2)
     End Sub
 
-    ''' <summary>
-    ''' Taps a key of a program's keypad (Panel1), which the program puts on the right half of
-    ''' the form in landscape.
-    ''' </summary>
-    Protected Shared Sub TapKeypad(f As Form, keypad As Control, col As Double, row As Double)
-        Dim landscape As Boolean = SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270
-        TapCell(keypad, If(landscape, f.Width / 2, 0), keypad.Width / 4, keypad.Height / 5, col, row)
+    ''' <summary>Taps a key of a program's 4 by 5 keypad (Panel1).</summary>
+    Protected Shared Sub TapKeypad(keypad As Control, col As Double, row As Double)
+        TapCell(keypad, keypad.Width / 4, keypad.Height / 5, col, row)
     End Sub
 
     ''' <summary>The open О программе window; the test closes it at its end.</summary>
@@ -73,13 +71,24 @@ Public MustInherit Class PhoneTest
     End Sub
 
     Protected Shared Sub Press(target As Control, x As Integer, y As Integer)
-        Cursor.Position = New Point(x, y)
+        MoveTo(target, x, y)
         Raise(target, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
     End Sub
 
     Protected Shared Sub Release(target As Control, x As Integer, y As Integer)
-        Cursor.Position = New Point(x, y)
+        MoveTo(target, x, y)
         Raise(target, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+    End Sub
+
+    ''' <summary>
+    ''' Puts the pointer at (x, y) of target's client area, which must show on the screen inside
+    ''' its window's client area.
+    ''' </summary>
+    Private Shared Sub MoveTo(target As Control, x As Integer, y As Integer)
+        Dim onScreen As Point = target.PointToScreen(New Point(x, y))
+        Dim window As Control = target.TopLevelControl
+        Assert.True(window.RectangleToScreen(window.ClientRectangle).Contains(onScreen) And Screen.PrimaryScreen.Bounds.Contains(onScreen), onScreen.ToString() & " is off the window")
+        Cursor.Position = onScreen
     End Sub
 
     ''' <summary>A menu item of the form by its name.</summary>

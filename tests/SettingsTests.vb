@@ -21,7 +21,7 @@ Public Class SettingsTests
         For Each k In {Keys.D2, Keys.Divide, Keys.D3}
             Key(f, k)
         Next
-        TapCell(f.Panel1, 0, f.Panel1.Width / 4, f.Panel1.Height / 5, 3, 3)
+        TapKeypad(f.Panel1, 3, 3)
         Assert.Equal("0.67", f.displayText.Text)
     End Sub
 

@@ -19,9 +19,9 @@ Partial Public Class Form1
         Dim var3 As Char
 
         Dim lodas As String = (Screen.PrimaryScreen.Bounds.Height - Panel1.Height) / 4
-        ' The screen height not covered by the working area. For example, bounds of 320 and a
-        ' working area of 294 give 26. This value and he are added to every row bound.
-        lodas = Screen.PrimaryScreen.Bounds.Height - Screen.PrimaryScreen.WorkingArea.Height
+        ' Where the client area begins on the screen: on the phone the taskbar's height, for
+        ' example 26. This value and he are added to every row bound.
+        lodas = PointToScreen(Point.Empty).Y
         Dim ball As Integer = 0
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Then
             ball = 0

@@ -13,9 +13,9 @@ Partial Public Class Form1
 
       Dim padBotWidth As String
       padBotWidth = (Screen.PrimaryScreen.Bounds.Height - Panel1.Height) / 4
-      ' This overwrites the line above, so the offset is the screen height minus the working area
-      ' height. MousePosition is in screen coordinates, so he and this offset shift each row band.
-      padBotWidth = Screen.PrimaryScreen.Bounds.Height - Screen.PrimaryScreen.WorkingArea.Height    
+      ' This overwrites the line above, so the offset is where the client area begins on the
+      ' screen (on the phone, the taskbar's height). MousePosition is in screen coordinates, so he and this offset shift each row band.
+      padBotWidth = PointToScreen(Point.Empty).Y    
 
       ' answer panel for date
       If MousePosition.X > 0 And MousePosition.X < Panel2.Width Then

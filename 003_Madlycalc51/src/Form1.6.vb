@@ -91,10 +91,10 @@ Partial Public Class Form1
         ' each is 320 wide. Panel1 is shortened by he because it starts he pixels down.
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Then
             Panel1.Width = Me.Width / 2
-            Panel1.Height = Me.Height - he
+            Panel1.Height = Me.ClientSize.Height - he
             Panel1.Left = Me.Width / 2
             Panel2.Width = Me.Width / 2
-            Panel2.Height = Me.Height
+            Panel2.Height = Me.ClientSize.Height
             Panel1.Top = he
             Panel2.Top = he
             Panel2.Left = 0
@@ -107,7 +107,7 @@ Partial Public Class Form1
         ' again for the new width.
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Then
             Panel1.Width = Me.Width
-            Panel1.Height = Me.Height - he
+            Panel1.Height = Me.ClientSize.Height - he
             Panel1.Left = 0
             Panel1.Top = he
             Panel2.Hide()
@@ -119,10 +119,10 @@ Partial Public Class Form1
 
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
             Panel1.Width = Me.Width / 2
-            Panel1.Height = Me.Height - he
+            Panel1.Height = Me.ClientSize.Height - he
             Panel1.Left = Me.Width / 2
             Panel2.Width = Me.Width / 2
-            Panel2.Height = Me.Height
+            Panel2.Height = Me.ClientSize.Height
             Panel1.Top = he
             Panel2.Top = he
             Panel2.Left = 0
@@ -133,7 +133,7 @@ Partial Public Class Form1
 
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
             Panel1.Width = Me.Width
-            Panel1.Height = Me.Height - he
+            Panel1.Height = Me.ClientSize.Height - he
             Panel1.Left = 0
             Panel1.Top = he
             Panel2.Hide()

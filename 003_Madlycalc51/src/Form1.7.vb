@@ -8,10 +8,10 @@ Partial Public Class Form1
         Dim TaskbarHeight As String
         Dim bounds As System.Drawing.Rectangle
         bounds = System.Windows.Forms.Screen.PrimaryScreen.Bounds
-        TaskbarHeight = CStr(bounds.Height - System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height)
+        TaskbarHeight = CStr(Me.PointToScreen(System.Drawing.Point.Empty).Y)
         If System.Windows.Forms.Control.MousePosition.X > 0 And System.Windows.Forms.Control.MousePosition.X < Me.Width Then
-            ' MousePosition is in screen coordinates, so the taskbar height is added to confine
-            ' the swipe to the top strip of height he.
+            ' MousePosition is in screen coordinates, so where the client area begins (on the
+            ' phone, the taskbar height) is added to confine the swipe to the top strip of height he.
             If System.Windows.Forms.Control.MousePosition.Y > 0 + CDbl(TaskbarHeight) And System.Windows.Forms.Control.MousePosition.Y < he + CDbl(TaskbarHeight) Then
                 ' The start X of the swipe is kept for MouseUp to compare against.
                 backspace = System.Windows.Forms.Control.MousePosition.X
@@ -24,7 +24,7 @@ Partial Public Class Form1
         Dim TaskbarHeight As String
         Dim bounds As System.Drawing.Rectangle
         bounds = System.Windows.Forms.Screen.PrimaryScreen.Bounds
-        TaskbarHeight = CStr(bounds.Height - System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Height)
+        TaskbarHeight = CStr(Me.PointToScreen(System.Drawing.Point.Empty).Y)
         If System.Windows.Forms.Control.MousePosition.X > 0 And System.Windows.Forms.Control.MousePosition.X < Me.Width Then
             If System.Windows.Forms.Control.MousePosition.Y > 0 + CDbl(TaskbarHeight) And System.Windows.Forms.Control.MousePosition.Y < he + CDbl(TaskbarHeight) Then
                 ' A swipe at least 25 px to the right deletes one character. For example, down at

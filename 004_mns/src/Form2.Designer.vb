@@ -110,6 +110,9 @@ Partial Class Form2
         Me.AutoScroll = True
         Me.BackColor = System.Drawing.Color.DimGray
         Me.ClientSize = New System.Drawing.Size(240, 268)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
+        Me.Location = System.Windows.Forms.Screen.PrimaryScreen.WorkingArea.Location
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
         Me.Controls.Add(Me.displayText)
         Me.Controls.Add(Me.Panel1)
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)

@@ -143,10 +143,10 @@ Public Class Form2
 #Region "MouseDown"
     Private Sub Form2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
 
-        ' MousePosition is in screen coordinates, while the band starts below the top bar. The gap
-        ' between the screen height and the working-area height is added to every Y test. For
-        ' example, a 320 screen with a 294 working area gives an offset of 26.
-        Dim bckCoord As String = (Screen.PrimaryScreen.Bounds.Height - Screen.PrimaryScreen.WorkingArea.Height)
+        ' MousePosition is in screen coordinates, while the band starts below the top bar. Where
+        ' the client area begins on the screen is added to every Y test. For example, a taskbar
+        ' 26 high gives an offset of 26.
+        Dim bckCoord As String = PointToScreen(Point.Empty).Y
 
         If MousePosition.X > 0 And MousePosition.X < Me.Width Then
 
@@ -166,7 +166,7 @@ Public Class Form2
 #Region "MouseUp"
     Private Sub Form2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
 
-        Dim bckCoord As String = (Screen.PrimaryScreen.Bounds.Height - Screen.PrimaryScreen.WorkingArea.Height)
+        Dim bckCoord As String = PointToScreen(Point.Empty).Y
 
         If MousePosition.X > 0 And MousePosition.X < Me.Width Then
 
@@ -217,7 +217,7 @@ Public Class Form2
             ' height he.
             If SystemSettings.ScreenOrientation = 1 Then
                 Panel1.Width = Me.Width / 2
-                Panel1.Height = Me.Height - he
+                Panel1.Height = Me.ClientSize.Height - he
                 Panel1.Left = Me.Width / 2
                 Panel1.Top = he
                 Panel1.Show()
@@ -226,7 +226,7 @@ Public Class Form2
 
             If SystemSettings.ScreenOrientation = 0 Then
                 Panel1.Width = Me.Width
-                Panel1.Height = Me.Height - he
+                Panel1.Height = Me.ClientSize.Height - he
                 Panel1.Left = 0
                 Panel1.Top = he
                 Panel1.Show()
@@ -236,7 +236,7 @@ Public Class Form2
 
             If SystemSettings.ScreenOrientation = 3 Then
                 Panel1.Width = Me.Width / 2
-                Panel1.Height = Me.Height - he
+                Panel1.Height = Me.ClientSize.Height - he
                 Panel1.Left = Me.Width / 2
                 Panel1.Top = he
                 Panel1.Show()
@@ -245,7 +245,7 @@ Public Class Form2
 
             If SystemSettings.ScreenOrientation = 2 Then
                 Panel1.Width = Me.Width
-                Panel1.Height = Me.Height - he
+                Panel1.Height = Me.ClientSize.Height - he
                 Panel1.Left = 0
                 Panel1.Top = he
                 Panel1.Show()
@@ -667,7 +667,7 @@ Public Class Form2
         Dim div5hP1 As String = ((Panel1.Height) / 5)
 
         Dim p1x As String = ((Screen.PrimaryScreen.Bounds.Height - Panel1.Height) / 4)
-        Dim bckCoord As String = (Screen.PrimaryScreen.Bounds.Height - Screen.PrimaryScreen.WorkingArea.Height)
+        Dim bckCoord As String = PointToScreen(Point.Empty).Y
 
         Dim orP1 As Integer = 0
 
