@@ -10,13 +10,16 @@ Public Class SettingsTests
         Dim settings = Open(Of Form3)()
         Assert.Equal(3D, settings.Values("Round").Value)
         Assert.Equal(CDec(Color.Black.ToArgb()), settings.Values("color display").Value)
-        settings.Values("Round").Value = 2
-        settings.Values("color button").Value = Color.Navy.ToArgb()
+        ' Typed as a user does, each field's first keystroke; 20 is above the greatest style, 15.
+        settings.Values("Round").Text = "2"
+        settings.Values("color button").Text = CStr(Color.Navy.ToArgb())
+        settings.Values("style button").Text = "20"
         settings.MenuItem1.PerformClick()
         For Each name In {"color button", "color display", "style button", "style display", "vibration",
                           "vibration interval", "G-sensor", "sleep", "ScreenOrientation", "Round"}
-            Assert.Equal(CInt(settings.Values(name).Value), Registry.GetValue(SettingsKey, name, Nothing))
+            Assert.Equal(settings.Values(name).Text, CStr(Registry.GetValue(SettingsKey, name, Nothing)))
         Next
+        Assert.Equal(15, Registry.GetValue(SettingsKey, "style button", Nothing))
         Dim f = Open(Of Form1)()
         For Each k In {Keys.D2, Keys.Divide, Keys.D3}
             Key(f, k)

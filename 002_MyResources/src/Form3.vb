@@ -36,7 +36,7 @@ Public Class Form3
             Dim caption As New Label()
             caption.Text = Settings(i, 1)
             caption.SetBounds(2, 4 + i * 26, 120, 20)
-            Dim value As New NumericUpDown()
+            Dim value As New Field()
             value.Minimum = Settings(i, 2)
             value.Maximum = Settings(i, 3)
             value.Value = If(Registry.GetValue(SettingsKey, Settings(i, 0), Nothing), Settings(i, 4))
@@ -56,5 +56,19 @@ Public Class Form3
             Registry.SetValue(SettingsKey, setting.Key, CInt(setting.Value.Value))
         Next
     End Sub
+
+    ''' <summary>
+    ''' A NumericUpDown whose Value always follows what its text shows, kept within its least and
+    ''' greatest value. Mono's NumericUpDown takes the first keystroke after it has set its own text
+    ''' as its own change and would keep the old Value.
+    ''' </summary>
+    Private Class Field
+        Inherits NumericUpDown
+
+        Protected Overrides Sub OnTextBoxTextChanged(ByVal source As Object, ByVal e As EventArgs)
+            MyBase.OnTextBoxTextChanged(source, e)
+            UserEdit = True
+        End Sub
+    End Class
 
 End Class
