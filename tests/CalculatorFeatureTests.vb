@@ -79,6 +79,7 @@ Public Class CalculatorFeatureTests
         Setting("sleep", 1)
         Dim f = Open(Of Form1)()
         Assert.True(Item(f, "MenuItem27").Checked)
+        Assert.True(f.Timer2.Enabled)
     End Sub
 
     <Fact>
@@ -150,7 +151,6 @@ Public Class CalculatorFeatureTests
         Setting("color display", Color.Red.ToArgb())
         Setting("color button", Color.Blue.ToArgb())
         Dim f = Open(Of Form1)()
-        f.Location = Point.Empty
         Key(f, Keys.D8)
         Key(f, Keys.D8)
         Assert.True(Shows(f, New Rectangle(0, 0, f.ClientSize.Width, Band), Color.Red))

@@ -136,4 +136,22 @@ Public Class CalculatorTests
         Assert.Equal(CStr(Math.PI), f.displayText.Text)
     End Sub
 
+    <Fact>
+    Public Sub ChoosingAContextMenuItemLeavesTheNumber()
+        Dim f = Open(Of Form1)()
+        SystemSettings.ScreenOrientation = ScreenOrientation.Angle90
+        Application.DoEvents()
+        Taps(f, "5")
+        ' While the menu is open, О программе is chosen where the menu shows it, over the not key.
+        AddHandler f.ContextMenu1.Popup,
+            Sub() f.BeginInvoke(Sub()
+                                    Cursor.Position = f.Panel2.PointToScreen(New Point(f.Panel2.Width * 3 \ 8, f.Panel1.Height * 3 \ 10))
+                                    Item(f, "MenuItem40").PerformClick()
+                                    GetType(ContextMenu).GetMethod("Hide", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).Invoke(f.ContextMenu1, Nothing)
+                                End Sub)
+        TapCell(f.Panel2, f.Panel2.Width, f.Panel1.Height / 5, 0, 0)
+        AboutWindow()
+        Assert.Equal("5", f.displayText.Text)
+    End Sub
+
 End Class

@@ -23,12 +23,14 @@ Partial Public Class Form1
         If MousePosition.Y > he + padBotWidth And _
             MousePosition.Y < PnlHight + he + padBotWidth Then
           ' fD is set before p2p runs and cleared after the menu call, so p2p runs once with "D"
-          ' and once with an empty string.
+          ' and once with an empty string. The tap ends when the menu has closed, as MousePosition
+          ' is then where an item was chosen.
           fD = "D"
           p2p()
           ContextMenu1.Show(Panel2, New System.Drawing.Point((Panel2.Width / 2), (Panel2.Height / 10)))
           fD = ""
           p2p()
+          vibra() : Exit Sub
         End If
       End If
 

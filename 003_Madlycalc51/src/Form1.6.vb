@@ -55,6 +55,7 @@ Partial Public Class Form1
 
         If Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "sleep", Nothing) = 1 Then
             MenuItem27.Checked = True
+            Timer2.Enabled = True
         End If
 
         '-------
@@ -633,6 +634,12 @@ Partial Public Class Form1
 #End Region
 
     Private Sub Panel2_GotFocus(ByVal s As Object, ByVal e As EventArgs) Handles Panel2.GotFocus
+    End Sub
+
+    Private Sub Panel1_GotFocus(ByVal s As Object, ByVal e As EventArgs) Handles Panel1.GotFocus
+    End Sub
+
+    Private Sub Panel1_Click(ByVal s As Object, ByVal e As EventArgs) Handles Panel1.Click
     End Sub
 
 End Class
