@@ -6,8 +6,6 @@ Partial Public Class Form1
 
     Private Sub Form1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
         Dim TaskbarHeight As String
-        Dim bounds As System.Drawing.Rectangle
-        bounds = System.Windows.Forms.Screen.PrimaryScreen.Bounds
         TaskbarHeight = CStr(Me.PointToScreen(System.Drawing.Point.Empty).Y)
         If System.Windows.Forms.Control.MousePosition.X > 0 And System.Windows.Forms.Control.MousePosition.X < Me.Width Then
             ' MousePosition is in screen coordinates, so where the client area begins (on the
@@ -22,8 +20,6 @@ Partial Public Class Form1
 
     Private Sub Form1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
         Dim TaskbarHeight As String
-        Dim bounds As System.Drawing.Rectangle
-        bounds = System.Windows.Forms.Screen.PrimaryScreen.Bounds
         TaskbarHeight = CStr(Me.PointToScreen(System.Drawing.Point.Empty).Y)
         If System.Windows.Forms.Control.MousePosition.X > 0 And System.Windows.Forms.Control.MousePosition.X < Me.Width Then
             If System.Windows.Forms.Control.MousePosition.Y > 0 + CDbl(TaskbarHeight) And System.Windows.Forms.Control.MousePosition.Y < he + CDbl(TaskbarHeight) Then
