@@ -37,7 +37,17 @@ Public Class CalculatorTests
     <InlineData("9 - 1 2 =", "-3")>
     <InlineData("6 * 7 =", "42")>
     <InlineData("1 . 5 + 1 =", "2.5")>
-    Public Sub KeypadComputes(keys As String, shown As String)
+    <InlineData("9 MenuItem3", "3")>
+    <InlineData("2 MenuItem4 1 0 =", "1024")>
+    <InlineData("7 MenuItem8 3 =", "1")>
+    <InlineData("4 MenuItem9", "0.25")>
+    <InlineData("0 MenuItem5", "0")>
+    <InlineData("0 MenuItem6", "1")>
+    <InlineData("0 MenuItem7", "0")>
+    <InlineData("0 MenuItem12", "0")>
+    <InlineData("0 MenuItem13", "1")>
+    <InlineData("0 MenuItem14", "0")>
+    Public Sub KeypadAndMoreActionsMenuCompute(keys As String, shown As String)
         Dim f = Open(Of Form1)()
         Taps(f, keys)
         Assert.Equal(shown, f.displayText.Text)
@@ -92,23 +102,6 @@ Public Class CalculatorTests
         Assert.Equal("12", f.displayText.Text)
         Press(f, 130, y) : Release(f, 100, y)
         Assert.Equal("", f.displayText.Text)
-    End Sub
-
-    <Theory>
-    <InlineData("9 MenuItem3", "3")>
-    <InlineData("2 MenuItem4 1 0 =", "1024")>
-    <InlineData("7 MenuItem8 3 =", "1")>
-    <InlineData("4 MenuItem9", "0.25")>
-    <InlineData("0 MenuItem5", "0")>
-    <InlineData("0 MenuItem6", "1")>
-    <InlineData("0 MenuItem7", "0")>
-    <InlineData("0 MenuItem12", "0")>
-    <InlineData("0 MenuItem13", "1")>
-    <InlineData("0 MenuItem14", "0")>
-    Public Sub MoreActionsMenu(keys As String, shown As String)
-        Dim f = Open(Of Form1)()
-        Taps(f, keys)
-        Assert.Equal(shown, f.displayText.Text)
     End Sub
 
     <Theory>
