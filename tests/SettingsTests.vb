@@ -8,6 +8,9 @@ Public Class SettingsTests
     Public Sub SavingWritesEachValueWhereTheCalculatorReadsIt()
         Setting("Round", 3)
         Dim settings = Open(Of Form3)()
+        For Each row As Control In settings.Controls
+            Assert.True(settings.ClientRectangle.Contains(row.Bounds), row.Text & " " & row.Bounds.ToString())
+        Next
         Assert.Equal(3D, settings.Values("Round").Value)
         Assert.Equal(CDec(Color.Black.ToArgb()), settings.Values("color display").Value)
         ' Typed as a user does, each field's first keystroke; 20 is above the greatest style, 15.

@@ -28,10 +28,13 @@ Public Class Form3
 
     Public Sub New()
         Text = "Настройки"
-        ClientSize = New Size(240, 268)
+        FormBorderStyle = FormBorderStyle.None
+        Location = Screen.PrimaryScreen.WorkingArea.Location
+        StartPosition = FormStartPosition.Manual
         AutoScroll = True
         Menu = New MainMenu()
         Menu.MenuItems.Add(MenuItem1)
+        ClientSize = New Size(240, 268)
         For i As Integer = 0 To Settings.GetLength(0) - 1
             Dim caption As New Label()
             caption.Text = Settings(i, 1)
