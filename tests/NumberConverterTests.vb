@@ -7,6 +7,8 @@ Public Class NumberConverterTests
     <InlineData("255", 10, 2, "11111111")>
     <InlineData("377", 8, 10, "255")>
     <InlineData("FF", 16, 8, "377")>
+    <InlineData("11111111111111111111111111111111", 2, 8, "37777777777")>
+    <InlineData("11111111111111111111111111111111", 2, 16, "ffffffff")>
     Public Sub ConvertsAmongBases(value As String, fromBase As Integer, toBase As Integer, expected As String)
         Assert.Equal(expected, CStr(New NumberConverter().ConvertBase(value, fromBase, toBase)))
     End Sub

@@ -13,7 +13,7 @@ Public Class NumberConverter
             End If
 
             If targetBase = 8 Then
-                Dim number As Integer = Convert.ToInt64(value, 2)
+                Dim number As Long = Convert.ToInt64(value, 2)
                 result = Convert.ToString(number, 8)
             End If
 
@@ -22,7 +22,7 @@ Public Class NumberConverter
             End If
 
             If targetBase = 16 Then
-                Dim number As Integer = Convert.ToInt64(value, 2)
+                Dim number As Long = Convert.ToInt64(value, 2)
                 ' Hex output uses lowercase digits, e.g. "11111111" becomes "ff".
                 result = Convert.ToString(number, 16)
             End If
