@@ -50,6 +50,9 @@ Public Class CalculatorFeatureTests
         Assert.Equal("", f.displayText.Text)
         Item(f, "MenuItem25").PerformClick()
         Assert.Equal("1212", f.displayText.Text)
+        Clipboard.Clear()
+        Item(f, "MenuItem25").PerformClick()
+        Assert.Equal("", f.displayText.Text)
     End Sub
 
     <Fact>

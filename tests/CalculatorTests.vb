@@ -47,6 +47,12 @@ Public Class CalculatorTests
     <InlineData("0 MenuItem12", "0")>
     <InlineData("0 MenuItem13", "1")>
     <InlineData("0 MenuItem14", "0")>
+    <InlineData("1 / 0 =", "Infinity")>
+    <InlineData("MenuItem3", "")>
+    <InlineData("4 +- MenuItem3", "NaN")>
+    <InlineData("9 MenuItem3 5", "5")>
+    <InlineData("4 MenuItem9 5", "5")>
+    <InlineData("+- MenuItem5", "-")>
     Public Sub KeypadAndMoreActionsMenuCompute(keys As String, shown As String)
         Dim f = Open(Of Form1)()
         Taps(f, keys)
@@ -66,6 +72,8 @@ Public Class CalculatorTests
         Dim f = Open(Of Form1)()
         Taps(f, "+-")
         Assert.Equal("-", f.displayText.Text)
+        Taps(f, "=")
+        Assert.Equal("-", f.displayText.Text)
         Taps(f, "+-")
         Assert.Equal("", f.displayText.Text)
         Taps(f, "5 +- . 2 .")
@@ -74,6 +82,10 @@ Public Class CalculatorTests
         Assert.Equal("4", f.displayText.Text)
         Taps(f, "7")
         Assert.Equal("7", f.displayText.Text)
+        Taps(f, "c . + =")
+        Assert.Equal(".", f.displayText.Text)
+        Taps(f, "c +- . +-")
+        Assert.Equal("-.", f.displayText.Text)
     End Sub
 
     <Fact>
@@ -89,6 +101,9 @@ Public Class CalculatorTests
         Assert.Equal("20.4", f.displayText.Text)
         Key(f, Keys.C)
         Assert.Equal("", f.displayText.Text)
+        Key(f, Keys.Decimal)
+        Key(f, Keys.Divide)
+        Assert.Equal(".", f.displayText.Text)
     End Sub
 
     <Fact>
@@ -117,7 +132,8 @@ Public Class CalculatorTests
     <InlineData("2 . 5 Ceil", "3")>
     <InlineData("4 x!", "24")>
     <InlineData("3 . 5 Round", "4")>
-    <InlineData("3 E", "6")>
+    <InlineData("3 E", "2.71828182845905")>
+    <InlineData("+- not", "-")>
     Public Sub ExtendedPanelBesideTheKeypad(keys As String, shown As String)
         Dim f = Open(Of Form1)()
         SystemSettings.ScreenOrientation = ScreenOrientation.Angle90

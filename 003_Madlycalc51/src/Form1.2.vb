@@ -62,7 +62,7 @@ Partial Public Class Form1
                 ElseIf displayText.Text.Length = 0 Then
                     displayText.Text &= "-"
                     nText()
-                ElseIf Not displayText.Text = chart() Then
+                ElseIf IsNumeric(displayText.Text) Then
                     displayText.Text = CDbl(displayText.Text) * -1
                     nText()
                 End If
@@ -75,10 +75,10 @@ Partial Public Class Form1
         If MousePosition.X > (CDbl(wow) * 2 + ball) And MousePosition.X < (CDbl(wow) * 3 + ball) Then
             If MousePosition.Y > (he + CDbl(lodas)) And MousePosition.Y < (he + CDbl(mows) + CDbl(lodas)) Then
 
-                ' Length is used as a Boolean, so operator keys do nothing on an empty display.
-                ' Otherwise the pending operation runs first. Then only the new operator's flag is
+                ' Operator keys do nothing unless the display holds a number: not while it is
+                ' empty or holds only a sign or the separator. Otherwise the pending operation runs first. Then only the new operator's flag is
                 ' set, and sign_Indicator = 1 makes the next digit replace the display.
-                If displayText.Text.Length Then
+                If IsNumeric(displayText.Text) Then
                     Calculate()
                     reset_SignBits()
                     divBit = 1
@@ -93,7 +93,7 @@ Partial Public Class Form1
         If MousePosition.X > (CDbl(wow) * 3 + ball) And MousePosition.X < (CDbl(wow) * 4 + ball) Then
             If MousePosition.Y > (he + CDbl(lodas)) And MousePosition.Y < (he + CDbl(mows) + CDbl(lodas)) Then
 
-                If displayText.Text.Length Then
+                If IsNumeric(displayText.Text) Then
                     Calculate()
                     reset_SignBits()
                     multBit = 1
@@ -161,7 +161,7 @@ Partial Public Class Form1
         If MousePosition.X > (CDbl(wow) * 3 + ball) And MousePosition.X < (CDbl(wow) * 4 + ball) Then
             If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows)) And MousePosition.Y < (CDbl(mows) * 2 + he + CDbl(lodas)) Then
 
-                If displayText.Text.Length Then
+                If IsNumeric(displayText.Text) Then
                     variable2 = displayText.Text
                     Calculate()
                     reset_SignBits()
@@ -227,7 +227,7 @@ Partial Public Class Form1
         If MousePosition.X > (CDbl(wow) * 3 + ball) And MousePosition.X < (CDbl(wow) * 4 + ball) Then
             If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows * 2)) And MousePosition.Y < (CDbl(mows) * 3 + he + CDbl(lodas)) Then
 
-                If displayText.Text.Length Then
+                If IsNumeric(displayText.Text) Then
                     Calculate()
                     reset_SignBits()
                     addBit = 1
@@ -293,16 +293,16 @@ Partial Public Class Form1
             ' The equals key spans two rows, rows 3 and 4 of column 3.
             If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows * 3)) And MousePosition.Y < (CDbl(mows) * 5 + he + CDbl(lodas)) Then
 
-                If displayText.Text.Length Then
+                If IsNumeric(displayText.Text) Then
                     Calculate()
                     reset_SignBits()
 
-                    var = displayText.Text
                     ' If the "Round" value or its key is missing, GetValue returns Nothing. That
                     ' converts to 0, so the result is not rounded. Math.Round throws for a place
-                    ' count outside 0 to 28.
+                    ' count outside 0 to 28. A result that a Decimal cannot hold, such as Infinity
+                    ' from 1 / 0, NaN or 1E+30, is shown unrounded.
                     var2 = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "Round", Nothing)
-                    If var2 <> 0 Then
+                    If var2 <> 0 AndAlso Decimal.TryParse(displayText.Text, Globalization.NumberStyles.Float, Nothing, var) Then
                         ' Math.Round on a Decimal rounds midpoints to even. For example, 2.345
                         ' with 2 places gives 2.34, and 3.14159 gives 3.14.
                         displayText.Text = Math.Round(var, var2)

@@ -38,7 +38,7 @@ Partial Public Class Form1
       If MousePosition.X > 0 And MousePosition.X < toppanel Then
         If MousePosition.Y > he + padBotWidth + PnlHight And _
             MousePosition.Y < he + padBotWidth + 2 * PnlHight Then
-          If displayText.Text.Length <> 0 Then
+          If IsNumeric(displayText.Text) Then
             ' Calculate runs before the flags are reset and the new one is set, so it still sees
             ' the operation chosen earlier.
             Calculate()
@@ -57,7 +57,7 @@ Partial Public Class Form1
       If MousePosition.X > toppanel And MousePosition.X < toppanel * 2 Then
         If MousePosition.Y > he + padBotWidth + PnlHight And _
             MousePosition.Y < he + padBotWidth + 2 * PnlHight Then
-          If displayText.Text.Length <> 0 Then
+          If IsNumeric(displayText.Text) Then
             variable1 = CDbl(displayText.Text)
             ' Not on a Double converts it to Long first, then complements the bits. For example 5
             ' gives -6, and 2.5 rounds to 2 and gives -3.
@@ -76,7 +76,7 @@ Partial Public Class Form1
       If MousePosition.X > toppanel * 2 And MousePosition.X < toppanel * 3 Then
         If MousePosition.Y > he + padBotWidth + PnlHight And _
             MousePosition.Y < he + padBotWidth + 2 * PnlHight Then
-          If displayText.Text.Length <> 0 Then
+          If IsNumeric(displayText.Text) Then
             Calculate()
             reset_SignBits()
             xorBit = 1
@@ -93,7 +93,7 @@ Partial Public Class Form1
       If MousePosition.X > toppanel * 3 And MousePosition.X < toppanel * 4 Then
         If MousePosition.Y > he + padBotWidth + PnlHight And _
             MousePosition.Y < he + padBotWidth + 2 * PnlHight Then
-          If displayText.Text.Length <> 0 Then
+          If IsNumeric(displayText.Text) Then
             Calculate()
             reset_SignBits()
             orBit = 1
@@ -110,7 +110,7 @@ Partial Public Class Form1
       If MousePosition.X > 0 And MousePosition.X < toppanel Then
         If MousePosition.Y > he + padBotWidth + 2 * PnlHight And _
              MousePosition.Y < he + padBotWidth + 3 * PnlHight Then
-          If displayText.Text.Length <> 0 Then
+          If IsNumeric(displayText.Text) Then
             ' CDbl throws on text that is not a number. Log is the natural log, so 0 gives
             ' -Infinity and a negative value gives NaN.
             displayText.Text = CStr(Log(CDbl(displayText.Text)))
@@ -128,7 +128,7 @@ Partial Public Class Form1
       If MousePosition.X > toppanel And MousePosition.X < toppanel * 2 Then
         If MousePosition.Y > he + padBotWidth + 2 * PnlHight And _
              MousePosition.Y < he + padBotWidth + 3 * PnlHight Then
-          If displayText.Text.Length <> 0 Then
+          If IsNumeric(displayText.Text) Then
             Calculate()
             reset_SignBits()
             combBit = 1
@@ -145,7 +145,7 @@ Partial Public Class Form1
       If MousePosition.X > toppanel * 2 And MousePosition.X < toppanel * 3 Then
         If MousePosition.Y > he + padBotWidth + 2 * PnlHight And _
              MousePosition.Y < he + padBotWidth + 3 * PnlHight Then
-          If displayText.Text.Length <> 0 Then
+          If IsNumeric(displayText.Text) Then
             Calculate()
             reset_SignBits()
             permBit = 1
@@ -162,7 +162,7 @@ Partial Public Class Form1
       If MousePosition.X > toppanel * 3 And MousePosition.X < toppanel * 4 Then
         If MousePosition.Y > he + padBotWidth + 2 * PnlHight And _
              MousePosition.Y < he + padBotWidth + 3 * PnlHight Then
-          If displayText.Text.Length <> 0 Then
+          If IsNumeric(displayText.Text) Then
             displayText.Text = CStr(Log10(CDbl(displayText.Text)))
             nText()
           End If
@@ -177,7 +177,7 @@ Partial Public Class Form1
       If MousePosition.X > 0 And MousePosition.X < toppanel * 2 Then
         If MousePosition.Y > he + padBotWidth + 3 * PnlHight And _
             MousePosition.Y < he + padBotWidth + 4 * PnlHight Then
-          If displayText.Text.Length <> 0 Then
+          If IsNumeric(displayText.Text) Then
             Dim abc As Double
             abc = CDbl(displayText.Text)
             ' Floor(-2.5) is -3, while Ceiling(-2.5) below is -2.
@@ -195,7 +195,7 @@ Partial Public Class Form1
       If MousePosition.X > toppanel * 2 And MousePosition.X < toppanel * 3 Then
         If MousePosition.Y > he + padBotWidth + 3 * PnlHight And _
             MousePosition.Y < he + padBotWidth + 4 * PnlHight Then
-          If displayText.Text.Length <> 0 Then
+          If IsNumeric(displayText.Text) Then
             Dim abc As Double
             abc = CDbl(displayText.Text)
             displayText.Text = CStr(Ceiling(abc))
@@ -213,7 +213,7 @@ Partial Public Class Form1
         If MousePosition.Y > he + padBotWidth + 3 * PnlHight And _
             MousePosition.Y < he + padBotWidth + 4 * PnlHight Then
           Dim dZ As Double
-          If displayText.Text.Length <> 0 Then
+          If IsNumeric(displayText.Text) Then
             dZ = CDbl(displayText.Text)
             Dim ptt As Object
             ptt = Factorial(dZ)
@@ -231,7 +231,7 @@ Partial Public Class Form1
       If MousePosition.X > 0 And MousePosition.X < toppanel * 2 Then
         If MousePosition.Y > he + padBotWidth + 4 * PnlHight And _
             MousePosition.Y < he + padBotWidth + 5 * PnlHight Then
-          If displayText.Text.Length <> 0 Then
+          If IsNumeric(displayText.Text) Then
             Dim x As Double
             x = CDbl(displayText.Text)
             ' Round with no mode rounds halves to even, so 2.5 gives 2 and 3.5 gives 4.
@@ -262,15 +262,10 @@ Partial Public Class Form1
       If MousePosition.X > toppanel * 3 And MousePosition.X < toppanel * 4 Then
         If MousePosition.Y > he + padBotWidth + 4 * PnlHight And _
             MousePosition.Y < he + padBotWidth + 5 * PnlHight Then
-          Dim dq As Double
-          Dim co As Object
-          If displayText.Text.Length <> 0 Then
-            dq = CDbl(displayText.Text)
-            co = Factorial(dq)
-            displayText.Text = CStr(co)
-            nText()
-          End If
+          ' Like PI, this replaces the display whether or not it was empty.
+          displayText.Text = CStr(Math.E)
           sign_Indicator = 1
+          nText()
 
           fD = "E"
           p2p()

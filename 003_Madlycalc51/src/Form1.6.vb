@@ -223,26 +223,33 @@ Partial Public Class Form1
     End Sub
 
     Private Sub MenuItem3_Click(ByVal s As Object, ByVal e As EventArgs) Handles MenuItem3.Click
-        displayText.Text = Sqrt(displayText.Text)
+        If IsNumeric(displayText.Text) Then
+            ' A negative number gives NaN.
+            displayText.Text = Sqrt(displayText.Text)
 
-        ' rounding
-        Dim d1 As System.Decimal = CDec(displayText.Text)
-        ' CInt of a missing registry value is 0, which leaves the result unrounded. Decimal
-        ' rounding accepts only 0 to 28 places, and other values make Round throw.
-        Dim rd As Integer = CInt(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "Round", Nothing))
-        If rd <> 0 Then
-            ' The setting is read again on every square root, so a registry change takes effect
-            ' without restarting.
-            displayText.Text = Round(d1, rd)
+            ' rounding
+            Dim d1 As System.Decimal
+            ' CInt of a missing registry value is 0, which leaves the result unrounded. Decimal
+            ' rounding accepts only 0 to 28 places, and other values make Round throw. NaN is
+            ' shown unrounded.
+            Dim rd As Integer = CInt(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "Round", Nothing))
+            If rd <> 0 AndAlso Decimal.TryParse(displayText.Text, Globalization.NumberStyles.Float, Nothing, d1) Then
+                ' The setting is read again on every square root, so a registry change takes effect
+                ' without restarting.
+                displayText.Text = Round(d1, rd)
+            End If
+
+            nText()
+            vibra()
         End If
-
-        nText()
-        vibra()
+        ' The next digit starts a fresh entry.
+        sign_Indicator = 1
     End Sub
 
     Private Sub MenuItem4_Click(ByVal s As Object, ByVal e As EventArgs) Handles MenuItem4.Click
-        ' A non-zero length counts as True, so the key does nothing on an empty display.
-        If displayText.Text.Length Then
+        ' The key does nothing unless the display holds a number: not while it is empty or
+        ' holds only a sign or the separator.
+        If IsNumeric(displayText.Text) Then
             ' Calculate runs before the operator bits are cleared and the new one is set. The
             ' following digit then replaces the display because sign_Indicator is 1.
             Calculate()
@@ -255,7 +262,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub MenuItem5_Click(ByVal s As Object, ByVal e As EventArgs) Handles MenuItem5.Click
-        If displayText.Text.Length Then
+        If IsNumeric(displayText.Text) Then
             ' The Double result is turned into text with the culture's separator. Both Replace
             ' calls then leave only the separator chart() returns, so the Decimal key's duplicate
             ' check can find it.
@@ -270,7 +277,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub MenuItem6_Click(ByVal s As Object, ByVal e As EventArgs) Handles MenuItem6.Click
-        If displayText.Text.Length Then
+        If IsNumeric(displayText.Text) Then
             displayText.Text = Cos(displayText.Text)
             displayText.Text = displayText.Text.Replace(".", chart)
             displayText.Text = displayText.Text.Replace(",", chart)
@@ -281,7 +288,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub MenuItem7_Click(ByVal s As Object, ByVal e As EventArgs) Handles MenuItem7.Click
-        If displayText.Text.Length Then
+        If IsNumeric(displayText.Text) Then
             displayText.Text = Tan(displayText.Text)
             displayText.Text = displayText.Text.Replace(".", chart)
             displayText.Text = displayText.Text.Replace(",", chart)
@@ -292,7 +299,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub MenuItem8_Click(ByVal s As Object, ByVal e As EventArgs) Handles MenuItem8.Click
-        If displayText.Text.Length Then
+        If IsNumeric(displayText.Text) Then
             Calculate()
             reset_SignBits()
             modBit = 1
@@ -303,7 +310,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub MenuItem9_Click(ByVal s As Object, ByVal e As EventArgs) Handles MenuItem9.Click
-        If displayText.Text.Length Then
+        If IsNumeric(displayText.Text) Then
 
             ' temp store displayText.Text
             Dim tempStoreDisplayText As String = displayText.Text
@@ -316,10 +323,11 @@ Partial Public Class Form1
             nText()
             vibra()
         End If
+        sign_Indicator = 1
     End Sub
 
     Private Sub MenuItem12_Click(ByVal s As Object, ByVal e As EventArgs) Handles MenuItem12.Click
-        If displayText.Text.Length Then
+        If IsNumeric(displayText.Text) Then
             displayText.Text = Sinh(displayText.Text)
             displayText.Text = displayText.Text.Replace(".", chart)
             displayText.Text = displayText.Text.Replace(",", chart)
@@ -330,7 +338,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub MenuItem13_Click(ByVal s As Object, ByVal e As EventArgs) Handles MenuItem13.Click
-        If displayText.Text.Length Then
+        If IsNumeric(displayText.Text) Then
             displayText.Text = Cosh(displayText.Text)
             displayText.Text = displayText.Text.Replace(".", chart)
             displayText.Text = displayText.Text.Replace(",", chart)
@@ -341,7 +349,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub MenuItem14_Click(ByVal s As Object, ByVal e As EventArgs) Handles MenuItem14.Click
-        If displayText.Text.Length Then
+        If IsNumeric(displayText.Text) Then
             displayText.Text = Tanh(displayText.Text)
             displayText.Text = displayText.Text.Replace(".", chart)
             displayText.Text = displayText.Text.Replace(",", chart)
@@ -588,7 +596,7 @@ Partial Public Class Form1
             nText()
         End If
         If e.KeyCode = Keys.Divide Then
-            If displayText.Text.Length Then
+            If IsNumeric(displayText.Text) Then
                 Calculate()
                 reset_SignBits()
                 divBit = 1
@@ -597,7 +605,7 @@ Partial Public Class Form1
             End If
         End If
         If e.KeyCode = Keys.Multiply Then
-            If displayText.Text.Length Then
+            If IsNumeric(displayText.Text) Then
                 Calculate()
 
                 reset_SignBits()
@@ -607,7 +615,7 @@ Partial Public Class Form1
             End If
         End If
         If e.KeyCode = Keys.Subtract Then
-            If displayText.Text.Length Then
+            If IsNumeric(displayText.Text) Then
                 ' Only the subtract key copies the display into variable2 before Calculate runs.
                 variable2 = CDbl(displayText.Text)
                 Calculate()

@@ -100,7 +100,8 @@ Partial Public Class Form1
     Private Sub MenuItem25_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem25.Click
         Dim iData As IDataObject
         iData = Clipboard.GetDataObject
-        If iData.GetDataPresent(DataFormats.Text) Then
+        ' An empty clipboard gives Nothing.
+        If iData IsNot Nothing AndAlso iData.GetDataPresent(DataFormats.Text) Then
             ' When sign_Indicator is 0 the paste appends; when it is 1 the paste replaces the text
             ' and resets it to 0.
             If sign_Indicator = 0 Then
@@ -113,7 +114,7 @@ Partial Public Class Form1
             End If
             fl = 1
         Else
-            ' Clipboard content without text clears the display.
+            ' An empty clipboard, or content without text, clears the display.
             displayText.Text = ""
             nText()
         End If
@@ -296,37 +297,51 @@ Partial Public Class Form1
         Dim i As Long
         ' CLng rounds a fractional value to a whole number. The decimal digits are then read as
         ' hexadecimal, so "10" becomes 16. For bases other than 10, Convert.ToInt32 treats up to 8
-        ' hex digits as a 32-bit pattern, and more digits overflow.
-        i = CLng(displayText.Text)
-        Dim x As Integer = Convert.ToInt32(CStr(i), 16)
-        displayText.Text = x
+        ' hex digits as a 32-bit pattern, and more digits overflow. A display that cannot be read
+        ' so, such as an empty or a negative one, is left as it is.
+        Try
+            i = CLng(displayText.Text)
+            Dim x As Integer = Convert.ToInt32(CStr(i), 16)
+            displayText.Text = x
+        Catch ex As Exception
+        End Try
         nText()
     End Sub
 
     Private Sub MenuItem33_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim i As Long
-        i = CLng(displayText.Text)
-        Dim x As Integer = Convert.ToInt32(CStr(i), 10)
-        displayText.Text = x
+        Try
+            i = CLng(displayText.Text)
+            Dim x As Integer = Convert.ToInt32(CStr(i), 10)
+            displayText.Text = x
+        Catch ex As Exception
+        End Try
         nText()
     End Sub
 
     Private Sub MenuItem34_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim i As Long
-        i = CLng(displayText.Text)
-        ' The digits are read as octal, so "17" becomes 15, and a digit 8 or 9 throws.
-        Dim x As Integer = Convert.ToInt32(CStr(i), 8)
-        displayText.Text = x
+        Try
+            i = CLng(displayText.Text)
+            ' The digits are read as octal, so "17" becomes 15, and a digit 8 or 9 leaves the
+            ' display as it is.
+            Dim x As Integer = Convert.ToInt32(CStr(i), 8)
+            displayText.Text = x
+        Catch ex As Exception
+        End Try
         nText()
     End Sub
 
     Private Sub MenuItem35_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim i As Long
-        i = CLng(displayText.Text)
-        ' The digits are read as binary, so "101" becomes 5, and any digit other than 0 or 1
-        ' throws.
-        Dim x As Integer = Convert.ToInt32(CStr(i), 2)
-        displayText.Text = x
+        Try
+            i = CLng(displayText.Text)
+            ' The digits are read as binary, so "101" becomes 5, and any digit other than 0 or 1
+            ' leaves the display as it is.
+            Dim x As Integer = Convert.ToInt32(CStr(i), 2)
+            displayText.Text = x
+        Catch ex As Exception
+        End Try
         nText()
     End Sub
 
