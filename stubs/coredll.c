@@ -1,4 +1,4 @@
-/* Stand-in for the phone's coredll.dll: the five calls the programs declare. Each prints one
+/* Stand-in for the phone's coredll.dll: the six calls the programs declare. Each prints one
    line to stderr saying what the phone was asked, so that a run shows it. */
 #include <stdio.h>
 
@@ -34,6 +34,12 @@ void *GetDC(void *hwnd)
 {
     fprintf(stderr, "coredll: GetDC(%p)\n", hwnd);
     return (void *)1;
+}
+
+int ReleaseDC(void *hwnd, void *hdc)
+{
+    fprintf(stderr, "coredll: ReleaseDC(%p, %p)\n", hwnd, hdc);
+    return hdc == (void *)1;
 }
 
 /* SETPOWERMANAGEMENT (0x1803) takes VIDEO_POWER_MANAGEMENT: Length, DPMSVersion, PowerState. */

@@ -29,10 +29,12 @@ Partial Public Class Form1
         Dim b7 As Bitmap = New Bitmap((pathOnly & "\themes\" & thPath & "\bs7.png").Replace("\", "/"))
         Dim bs7 As Bitmap = New Bitmap((pathOnly & "\themes\" & thPath & "\b7.png").Replace("\", "/"))
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
+            b7.Dispose() : bs7.Dispose()
             b7 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs8.png").Replace("\", "/"))
             bs7 = New Bitmap((pathOnly & "\themes\" & thPath & "\b8.png").Replace("\", "/"))
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
+            b7.Dispose() : bs7.Dispose()
             b7 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs7.png").Replace("\", "/"))
             bs7 = New Bitmap((pathOnly & "\themes\" & thPath & "\b7.png").Replace("\", "/"))
         End If
@@ -66,12 +68,14 @@ Partial Public Class Form1
             gfx.DrawImage(b1, w * 3, h, rectArea, GraphicsUnit.Pixel)
         End If
         Dim g As Graphics = Panel2.CreateGraphics
+        Dim btnFont As Font = New Font("Courier New", w / 6, styleTXT)
+        Dim Br As SolidBrush = New SolidBrush(Color.FromArgb(colorARGB))
         ' The labels come after the images of their row so the text stays on top of the key art.
-        g.DrawString("Дополнительно", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 2.5, h / 4)
-        g.DrawString("and", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 3.5, h / 4 + h)
-        g.DrawString("not", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 3.5 + w, h / 4 + h)
-        g.DrawString("xor", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 3.5 + w * 2, h / 4 + h)
-        g.DrawString("or", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 3.5 + w * 3, h / 4 + h)
+        g.DrawString("Дополнительно", btnFont, Br, w / 2.5, h / 4)
+        g.DrawString("and", btnFont, Br, w / 3.5, h / 4 + h)
+        g.DrawString("not", btnFont, Br, w / 3.5 + w, h / 4 + h)
+        g.DrawString("xor", btnFont, Br, w / 3.5 + w * 2, h / 4 + h)
+        g.DrawString("or", btnFont, Br, w / 3.5 + w * 3, h / 4 + h)
         If fD = "" Then
             ' From the third row on, rows are shifted down by 1 and then 2 pixels.
             gfx.DrawImage(bs1, 0, h * 2 + 1, rectArea, GraphicsUnit.Pixel)
@@ -92,18 +96,20 @@ Partial Public Class Form1
         If fD = "lg" Then
             gfx.DrawImage(b1, w * 3, h * 2 + 1, rectArea, GraphicsUnit.Pixel)
         End If
-        g.DrawString("In", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 3.5, h / 4 + 2 * h)
-        g.DrawString("nCr", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 3.5 + w, h / 4 + 2 * h)
-        g.DrawString("nPr", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 3.5 + w * 2, h / 4 + 2 * h)
-        g.DrawString("lg", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 3.5 + w * 3, h / 4 + 2 * h)
+        g.DrawString("In", btnFont, Br, w / 3.5, h / 4 + 2 * h)
+        g.DrawString("nCr", btnFont, Br, w / 3.5 + w, h / 4 + 2 * h)
+        g.DrawString("nPr", btnFont, Br, w / 3.5 + w * 2, h / 4 + 2 * h)
+        g.DrawString("lg", btnFont, Br, w / 3.5 + w * 3, h / 4 + 2 * h)
 
         Dim bs5 As Bitmap = New Bitmap((pathOnly & "\themes\" & thPath & "\bs5.png").Replace("\", "/"))
         Dim b5 As Bitmap = New Bitmap((pathOnly & "\themes\" & thPath & "\b5.png").Replace("\", "/"))
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
+            bs5.Dispose() : b5.Dispose()
             bs5 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs4.png").Replace("\", "/"))
             b5 = New Bitmap((pathOnly & "\themes\" & thPath & "\b4.png").Replace("\", "/"))
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
+            bs5.Dispose() : b5.Dispose()
             bs5 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs5.png").Replace("\", "/"))
             b5 = New Bitmap((pathOnly & "\themes\" & thPath & "\b5.png").Replace("\", "/"))
         End If
@@ -124,10 +130,10 @@ Partial Public Class Form1
         If fD = "x!" Then
             gfx.DrawImage(b1, w * 3, h * 3 + 1, rectArea, GraphicsUnit.Pixel)
         End If
-        g.DrawString("Floor", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 2.5, h / 4 + 3 * h)
+        g.DrawString("Floor", btnFont, Br, w / 2.5, h / 4 + 3 * h)
         ' The 1.7 multiplier puts "Ceil" in column 2, the first cell after the double-width key.
-        g.DrawString("Ceil", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 2.5 + w * 1.7, h / 4 + 3 * h)
-        g.DrawString("x!", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 2.5 + w * 3, h / 4 + 3 * h)
+        g.DrawString("Ceil", btnFont, Br, w / 2.5 + w * 1.7, h / 4 + 3 * h)
+        g.DrawString("x!", btnFont, Br, w / 2.5 + w * 3, h / 4 + 3 * h)
 
         Dim zn As String
         zn = "Round"
@@ -145,9 +151,11 @@ Partial Public Class Form1
         If fD = "E" Then
             gfx.DrawImage(b1, w * 3, h * 4 + 2, rectArea, GraphicsUnit.Pixel)
         End If
-        g.DrawString(zn, New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 2.5, h / 4 + 4 * h)
-        g.DrawString("PI", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 2.5 + w * 2, h / 4 + 4 * h)
-        g.DrawString("E", New Font("Courier New", w / 6, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), w / 2.5 + w * 3, h / 4 + 4 * h)
+        g.DrawString(zn, btnFont, Br, w / 2.5, h / 4 + 4 * h)
+        g.DrawString("PI", btnFont, Br, w / 2.5 + w * 2, h / 4 + 4 * h)
+        g.DrawString("E", btnFont, Br, w / 2.5 + w * 3, h / 4 + 4 * h)
+        btnFont.Dispose() : Br.Dispose() : g.Dispose() : gfx.Dispose()
+        b1.Dispose() : bs1.Dispose() : b7.Dispose() : bs7.Dispose() : b5.Dispose() : bs5.Dispose()
     End Sub
     Private Sub Panel1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Panel1.MouseUp
         ' Releasing on Panel1 clears fD, the pressed-key name p2p reads, before p1p runs.

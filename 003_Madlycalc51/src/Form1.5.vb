@@ -33,22 +33,23 @@ Partial Public Class Form1
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
             If Screen.PrimaryScreen.Bounds.Width = 640 Then
                 b = Width / 2 / 27
-            End If
-            If Screen.PrimaryScreen.Bounds.Width = 400 Then
+            ElseIf Screen.PrimaryScreen.Bounds.Width = 400 Then
                 ' A 400-wide form gives 400 / 2 / 15 = 13.3, stored as 13.
                 b = Width / 2 / 15
             Else
-                ' Landscape halves the width first, e.g. a 640-wide form gives 640 / 2 / 25 =
-                ' 12.8, stored as 13.
+                ' Landscape halves the width first, e.g. a 480-wide form gives 480 / 2 / 25 =
+                ' 9.6, stored as 10.
                 b = Width / 2 / 25
             End If
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
+            pic1u.Dispose() : pic1d.Dispose()
             pic1u = New Bitmap((pathOnly & "\themes\" & thPath & "\b1.png").Replace("\", "/"))
             pic1d = New Bitmap((pathOnly & "\themes\" & thPath & "\bs1.png").Replace("\", "/"))
 
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Then
+            pic1u.Dispose() : pic1d.Dispose()
             pic1u = New Bitmap((pathOnly & "\themes\" & thPath & "\b2.png").Replace("\", "/"))
             pic1d = New Bitmap((pathOnly & "\themes\" & thPath & "\bs2.png").Replace("\", "/"))
 
@@ -154,6 +155,8 @@ Partial Public Class Form1
         textGfx.DrawString("0", btnFont, Br, pW / 2.5, pH / 4 + 0 + pH * 4)
         textGfx.DrawString(chart(), btnFont, Br, pW / 2.5 + pW * 2, pH / 4 + 0 + pH * 4)
         textGfx.DrawString("=", btnFont, Br, pW / 2.5 + pW * 3, pH / 4 + 0 + pH * 4)
+        btnFont.Dispose() : Br.Dispose() : textGfx.Dispose() : panelGfx.Dispose()
+        pic1d.Dispose() : pic1u.Dispose() : pic3d.Dispose() : pic3u.Dispose() : pic6d.Dispose() : pic6u.Dispose()
 
         nText()
     End Sub

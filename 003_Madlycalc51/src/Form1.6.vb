@@ -39,8 +39,8 @@ Partial Public Class Form1
             Timer1.Enabled = True
         End If
 
-        ' Values outside 0 to 3 leave the current orientation unchanged.
-        Select Case Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "ScreenOrientation", Nothing)
+        ' No value, or one outside 0 to 3, leaves the current orientation unchanged.
+        Select Case If(Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "ScreenOrientation", Nothing), -1)
             Case 0
                 SystemSettings.ScreenOrientation = ScreenOrientation.Angle0
             Case 1
@@ -89,13 +89,13 @@ Partial Public Class Form1
         End If
 
         ' In landscape Panel1 takes the right half and Panel2 the left half. On a 640-wide form
-        ' each is 320 wide. Panel1 is shortened by he because it starts he pixels down.
+        ' each is 320 wide. Both are shortened by he because they start he pixels down.
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Then
             Panel1.Width = Me.Width / 2
             Panel1.Height = Me.ClientSize.Height - he
             Panel1.Left = Me.Width / 2
             Panel2.Width = Me.Width / 2
-            Panel2.Height = Me.ClientSize.Height
+            Panel2.Height = Me.ClientSize.Height - he
             Panel1.Top = he
             Panel2.Top = he
             Panel2.Left = 0
@@ -123,7 +123,7 @@ Partial Public Class Form1
             Panel1.Height = Me.ClientSize.Height - he
             Panel1.Left = Me.Width / 2
             Panel2.Width = Me.Width / 2
-            Panel2.Height = Me.ClientSize.Height
+            Panel2.Height = Me.ClientSize.Height - he
             Panel1.Top = he
             Panel2.Top = he
             Panel2.Left = 0
@@ -158,6 +158,8 @@ Partial Public Class Form1
         bmp = New Bitmap((pathOnly & "\themes\" & thPath & "\ds4.png").Replace("\", "/"))
         gr.DrawImage(bmp, 0, 0)
         Dim bigFont As Font
+        Dim shownFont As Font
+        Dim displayBrush As New SolidBrush(Color.FromArgb(CInt(colorDisplayARGB)))
         Dim textSize As New SizeF
         textSize = gr.MeasureString(displayText.Text, textFont)
         Dim halfHe As Integer
@@ -205,21 +207,28 @@ Partial Public Class Form1
         bigTextSize = gr.MeasureString(displayText.Text, bigFont)
         If Me.Width > bigTextSize.Width Then
             shr = he / 2
+            textFont.Dispose()
             textFont = New Font("Courier New", shr, styleTXT)
             textSize = gr.MeasureString(displayText.Text, textFont)
             ' The x offset right-aligns the text. In both branches the text is centred vertically
             ' on halfHe, the middle of the strip.
-            gr.DrawString(displayText.Text, New Font("Courier New", shr, styleTXT2), New SolidBrush(Color.FromArgb(CInt(colorDisplayARGB))), Me.Width - textSize.Width, shr - textSize.Height / 2)
+            shownFont = New Font("Courier New", shr, styleTXT2)
+            gr.DrawString(displayText.Text, shownFont, displayBrush, Me.Width - textSize.Width, shr - textSize.Height / 2)
         End If
         If Me.Width <= bigTextSize.Width Then
             shr = he / 4
+            textFont.Dispose()
             textFont = New Font("Courier New", shr, styleTXT)
             textSize = gr.MeasureString(displayText.Text, textFont)
-            gr.DrawString(displayText.Text, New Font("Courier New", shr, styleTXT2), New SolidBrush(Color.FromArgb(CInt(colorDisplayARGB))), Me.Width - textSize.Width, halfHe - textSize.Height / 2)
+            shownFont = New Font("Courier New", shr, styleTXT2)
+            gr.DrawString(displayText.Text, shownFont, displayBrush, Me.Width - textSize.Width, halfHe - textSize.Height / 2)
         End If
         ' The operator font scales with form width. For example a 480-wide form gives 480 / 25 =
         ' 19.2 points.
-        gr.DrawString(signText, New Font("Courier New", CSng(Me.Width / 25), styleTXT2), New SolidBrush(Color.FromArgb(CInt(colorDisplayARGB))), 10, 5)
+        Dim signFont As New Font("Courier New", CSng(Me.Width / 25), styleTXT2)
+        gr.DrawString(signText, signFont, displayBrush, 10, 5)
+        signFont.Dispose() : shownFont.Dispose() : bigFont.Dispose() : textFont.Dispose()
+        displayBrush.Dispose() : bmp.Dispose() : gr.Dispose()
     End Sub
 
     Private Sub MenuItem3_Click(ByVal s As Object, ByVal e As EventArgs) Handles MenuItem3.Click
@@ -421,6 +430,7 @@ Partial Public Class Form1
 
         ' Call ExtEscape, passing in the appropriate parameters. 
         ExtEscapeSet(hdc, SETPOWERMANAGEMENT, 12, ptrData, 0, IntPtr.Zero)
+        ReleaseDC(IntPtr.Zero, hdc)
 
     End Sub
 
@@ -431,6 +441,7 @@ Partial Public Class Form1
         Dim hdc As IntPtr = GetDC(IntPtr.Zero)
         Dim ptrData As [Byte]() = {12, 0, 0, 0, 1, 0, 0, 0, 1, 0, 0, 0, 0}
         ExtEscapeSet(hdc, SETPOWERMANAGEMENT, 12, ptrData, 0, IntPtr.Zero)
+        ReleaseDC(IntPtr.Zero, hdc)
     End Sub
 
     Private Sub Form1_KeyDown(ByVal s As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown

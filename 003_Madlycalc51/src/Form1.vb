@@ -42,6 +42,10 @@ Partial Public Class Form1
     ''' form.
     ''' </summary>
     Public Declare Function GetDC Lib "coredll" (ByVal hwnd As IntPtr) As IntPtr
+    ''' <summary>
+    ''' Gives back a device context that GetDC handed out.
+    ''' </summary>
+    Public Declare Function ReleaseDC Lib "coredll" (ByVal hwnd As IntPtr, ByVal hdc As IntPtr) As Integer
 
     ''' <summary>
     ''' Escape code for the nEscape argument of ExtEscapeSet, sent with a device context from
