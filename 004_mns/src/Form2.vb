@@ -273,6 +273,8 @@ Public Class Form2
         font = New Drawing.Font("Courier New", shr, styleTXT)
         Dim Graphics As Graphics = Me.CreateGraphics
         Dim bmp As New Bitmap((pathOnly & "\themes\" & thPath & "\ds4.png").Replace("\", "/"))
+        Dim shownFont As Font
+        Dim displayBrush As New SolidBrush(Color.FromArgb(colorDisplayARGB))
         Graphics.DrawImage(bmp, 0, 0) 'draw the image at co-ordinates 0,0
 
         Dim sf As New SizeF
@@ -286,20 +288,25 @@ Public Class Form2
         If Me.Width > sh.Width Then
 
             shr = he / 2
+            font.Dispose()
             font = New Drawing.Font("Courier New", shr, styleTXT)
             sf = Graphics.MeasureString(displayText.Text, font)
 
-            Graphics.DrawString(displayText.Text, New Font("Courier New", shr, styleTXT2), New SolidBrush(Color.FromArgb(colorDisplayARGB)), Me.Width - sf.Width, shr - sf.Height / 2)
+            shownFont = New Font("Courier New", shr, styleTXT2)
+            Graphics.DrawString(displayText.Text, shownFont, displayBrush, Me.Width - sf.Width, shr - sf.Height / 2)
         End If
 
         If Me.Width <= sh.Width Then
 
             shr = he / 4
+            font.Dispose()
             font = New Drawing.Font("Courier New", shr, styleTXT)
             sf = Graphics.MeasureString(displayText.Text, font)
 
-            Graphics.DrawString(displayText.Text, New Font("Courier New", shr, styleTXT2), New SolidBrush(Color.FromArgb(colorDisplayARGB)), Me.Width - sf.Width, hee - sf.Height / 2)
+            shownFont = New Font("Courier New", shr, styleTXT2)
+            Graphics.DrawString(displayText.Text, shownFont, displayBrush, Me.Width - sf.Width, hee - sf.Height / 2)
         End If
+        font.Dispose() : font2.Dispose() : shownFont.Dispose() : displayBrush.Dispose() : bmp.Dispose() : Graphics.Dispose()
 
 
     End Sub
@@ -341,14 +348,12 @@ Public Class Form2
             End If
         End If
 
-        ' Landscape: the keypad uses half the form width. A screen 400 wide gets Width/2/15, and
-        ' every other width, including 640, ends with Width/2/25 because the second If's Else runs
-        ' after the first.
+        ' Landscape: the keypad uses half the form width. A screen 640 wide gets Width/2/27, one
+        ' 400 wide Width/2/15, and every other width Width/2/25.
         If SystemSettings.ScreenOrientation = 1 Or SystemSettings.ScreenOrientation = 3 Then
             If Screen.PrimaryScreen.Bounds.Width = 640 Then
                 XX = Me.Width / 2 / 27
-            End If
-            If Screen.PrimaryScreen.Bounds.Width = 400 Then
+            ElseIf Screen.PrimaryScreen.Bounds.Width = 400 Then
                 XX = Me.Width / 2 / 15
             Else
                 XX = Me.Width / 2 / 25
@@ -356,11 +361,13 @@ Public Class Form2
         End If
 
         If SystemSettings.ScreenOrientation = 0 Or SystemSettings.ScreenOrientation = 2 Then
+            bmb1.Dispose() : bmBS1.Dispose()
             bmb1 = New Bitmap((pathOnly & "\themes\" & thPath & "\b1.png").Replace("\", "/"))
             bmBS1 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs1.png").Replace("\", "/"))
         End If
 
         If SystemSettings.ScreenOrientation = 3 Or SystemSettings.ScreenOrientation = 1 Then
+            bmb1.Dispose() : bmBS1.Dispose()
             bmb1 = New Bitmap((pathOnly & "\themes\" & thPath & "\b2.png").Replace("\", "/"))
             bmBS1 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs2.png").Replace("\", "/"))
         End If
@@ -413,19 +420,24 @@ Public Class Form2
 
         'BUTTONS
         Dim f1 As Graphics = Panel1.CreateGraphics
+        Dim keyFont As New Font("Courier New", XX, styleTXT)
+        Dim baseFont As New Font("Courier New", CSng(XX / 2), styleTXT)
+        Dim keyBrush As New SolidBrush(Color.FromArgb(colorARGB))
+        Dim greyBrush As New SolidBrush(Color.DarkGray)
+        Dim markBrush As New SolidBrush(Color.Black)
         ' Keys that the current opt does not accept are drawn in DarkGray. Panel1_MouseDown uses
         ' the same opt tests to ignore them, so change both places together.
         If opt = 0 Then
-            f1.DrawString("A", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5), (div5hP1 / 4 + 0))
-            f1.DrawString("B", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0))
-            f1.DrawString("C", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0))
-            f1.DrawString("D", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5 + div4wP1 * 3), (div5hP1 / 4 + 0))
+            f1.DrawString("A", keyFont, keyBrush, (div4wP1 / 2.5), (div5hP1 / 4 + 0))
+            f1.DrawString("B", keyFont, keyBrush, (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0))
+            f1.DrawString("C", keyFont, keyBrush, (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0))
+            f1.DrawString("D", keyFont, keyBrush, (div4wP1 / 2.5 + div4wP1 * 3), (div5hP1 / 4 + 0))
         End If
         If opt <> 0 Then
-            f1.DrawString("A", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.DarkGray), (div4wP1 / 2.5), (div5hP1 / 4 + 0))
-            f1.DrawString("B", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.DarkGray), (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0))
-            f1.DrawString("C", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.DarkGray), (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0))
-            f1.DrawString("D", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.DarkGray), (div4wP1 / 2.5 + div4wP1 * 3), (div5hP1 / 4 + 0))
+            f1.DrawString("A", keyFont, greyBrush, (div4wP1 / 2.5), (div5hP1 / 4 + 0))
+            f1.DrawString("B", keyFont, greyBrush, (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0))
+            f1.DrawString("C", keyFont, greyBrush, (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0))
+            f1.DrawString("D", keyFont, greyBrush, (div4wP1 / 2.5 + div4wP1 * 3), (div5hP1 / 4 + 0))
         End If
 
         If fD = "" Then
@@ -460,25 +472,25 @@ Public Class Form2
             Graphics.DrawImage(BMB1, div4wP1 * 3, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
         End If
         If opt = 0 Or opt = 1 Or opt = 2 Then
-            f1.DrawString("7", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5), (div5hP1 / 4 + 0 + div5hP1))
+            f1.DrawString("7", keyFont, keyBrush, (div4wP1 / 2.5), (div5hP1 / 4 + 0 + div5hP1))
         End If
         If opt = 0 Or opt = 1 Then
-            f1.DrawString("8", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0 + div5hP1))
-            f1.DrawString("9", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1))
+            f1.DrawString("8", keyFont, keyBrush, (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0 + div5hP1))
+            f1.DrawString("9", keyFont, keyBrush, (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1))
         End If
         If opt = 3 Then
-            f1.DrawString("7", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.DarkGray), (div4wP1 / 2.5), (div5hP1 / 4 + 0 + div5hP1))
+            f1.DrawString("7", keyFont, greyBrush, (div4wP1 / 2.5), (div5hP1 / 4 + 0 + div5hP1))
         End If
         If opt = 3 Or opt = 2 Then
-            f1.DrawString("8", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.DarkGray), (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0 + div5hP1))
-            f1.DrawString("9", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.DarkGray), (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1))
+            f1.DrawString("8", keyFont, greyBrush, (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0 + div5hP1))
+            f1.DrawString("9", keyFont, greyBrush, (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1))
         End If
 
         If opt = 0 Then
-            f1.DrawString("E", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1))
+            f1.DrawString("E", keyFont, keyBrush, (div4wP1 / 2.5 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1))
         End If
         If opt <> 0 Then
-            f1.DrawString("E", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.DarkGray), (div4wP1 / 2.5 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1))
+            f1.DrawString("E", keyFont, greyBrush, (div4wP1 / 2.5 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1))
         End If
 
         If fD = "" Then
@@ -514,21 +526,21 @@ Public Class Form2
         End If
 
         If opt = 0 Or opt = 1 Or opt = 2 Then
-            f1.DrawString("4", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5), (div5hP1 / 4 + 0 + div5hP1 * 2))
-            f1.DrawString("5", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 2))
-            f1.DrawString("6", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 2))
+            f1.DrawString("4", keyFont, keyBrush, (div4wP1 / 2.5), (div5hP1 / 4 + 0 + div5hP1 * 2))
+            f1.DrawString("5", keyFont, keyBrush, (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 2))
+            f1.DrawString("6", keyFont, keyBrush, (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 2))
         End If
         If opt = 3 Then
-            f1.DrawString("4", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.DarkGray), (div4wP1 / 2.5), (div5hP1 / 4 + 0 + div5hP1 * 2))
-            f1.DrawString("5", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.DarkGray), (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 2))
-            f1.DrawString("6", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.DarkGray), (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 2))
+            f1.DrawString("4", keyFont, greyBrush, (div4wP1 / 2.5), (div5hP1 / 4 + 0 + div5hP1 * 2))
+            f1.DrawString("5", keyFont, greyBrush, (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 2))
+            f1.DrawString("6", keyFont, greyBrush, (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 2))
         End If
 
         If opt = 0 Then
-            f1.DrawString("F", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 2))
+            f1.DrawString("F", keyFont, keyBrush, (div4wP1 / 2.5 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 2))
         End If
         If opt <> 0 Then
-            f1.DrawString("F", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.DarkGray), (div4wP1 / 2.5 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 2))
+            f1.DrawString("F", keyFont, greyBrush, (div4wP1 / 2.5 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 2))
         End If
 
         If fD = "" Then
@@ -556,14 +568,14 @@ Public Class Form2
             Graphics.DrawImage(BMB1, div4wP1 * 2, 0 + div5hP1 * 3 + 1, imageRec1, GraphicsUnit.Pixel)
         End If
         ' 1 and 0 are valid in every base, so they are always drawn in the button colour.
-        f1.DrawString("1", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5), (div5hP1 / 4 + 0 + div5hP1 * 3))
+        f1.DrawString("1", keyFont, keyBrush, (div4wP1 / 2.5), (div5hP1 / 4 + 0 + div5hP1 * 3))
         If opt = 0 Or opt = 1 Or opt = 2 Then
-            f1.DrawString("2", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 3))
-            f1.DrawString("3", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 3))
+            f1.DrawString("2", keyFont, keyBrush, (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 3))
+            f1.DrawString("3", keyFont, keyBrush, (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 3))
         End If
         If opt = 3 Then
-            f1.DrawString("2", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.DarkGray), (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 3))
-            f1.DrawString("3", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.DarkGray), (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 3))
+            f1.DrawString("2", keyFont, greyBrush, (div4wP1 / 2.5 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 3))
+            f1.DrawString("3", keyFont, greyBrush, (div4wP1 / 2.5 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 3))
         End If
 
         Dim imageRec3 As New Rectangle(0, 0, div4wP1, div5hP1 * 2)
@@ -624,38 +636,41 @@ Public Class Form2
         End If
 
         If opt = 0 Then
-            f1.DrawString("dec", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("oct", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("bin", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("dec", baseFont, keyBrush, (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("oct", baseFont, keyBrush, (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("bin", baseFont, keyBrush, (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
             ' The active base is marked with a bullet (U+2022) and drawn in black. The other base
             ' labels use the button colour at half the digit size.
-            f1.DrawString(ChrW(8226) & "hex", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.Black), (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString(ChrW(8226) & "hex", baseFont, markBrush, (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
         End If
 
         If opt = 1 Then
-            f1.DrawString("hex", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("oct", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("bin", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString(ChrW(8226) & "dec", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.Black), (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("hex", baseFont, keyBrush, (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("oct", baseFont, keyBrush, (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("bin", baseFont, keyBrush, (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString(ChrW(8226) & "dec", baseFont, markBrush, (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
         End If
 
         If opt = 2 Then
-            f1.DrawString("hex", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("dec", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("bin", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString(ChrW(8226) & "oct", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.Black), (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("hex", baseFont, keyBrush, (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("dec", baseFont, keyBrush, (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("bin", baseFont, keyBrush, (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString(ChrW(8226) & "oct", baseFont, markBrush, (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
         End If
 
 
         If opt = 3 Then
-            f1.DrawString("hex", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("dec", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString("oct", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
-            f1.DrawString(ChrW(8226) & "bin", New Font("Courier New", CSng(XX / 2), styleTXT), New SolidBrush(Color.Black), (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("hex", baseFont, keyBrush, (div4wP1 / 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("dec", baseFont, keyBrush, (div4wP1 / 3 + div4wP1), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString("oct", baseFont, keyBrush, (div4wP1 / 3 + div4wP1 * 2), (div5hP1 / 4 + 0 + div5hP1 * 4))
+            f1.DrawString(ChrW(8226) & "bin", baseFont, markBrush, (div4wP1 / 3 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 4))
 
         End If
 
-        f1.DrawString("0", New Font("Courier New", XX, styleTXT), New SolidBrush(Color.FromArgb(colorARGB)), (div4wP1 / 2.5 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 3))
+        f1.DrawString("0", keyFont, keyBrush, (div4wP1 / 2.5 + div4wP1 * 3), (div5hP1 / 4 + 0 + div5hP1 * 3))
+        keyFont.Dispose() : baseFont.Dispose() : keyBrush.Dispose() : greyBrush.Dispose() : markBrush.Dispose()
+        bmBS1.Dispose() : bmb1.Dispose() : bmb3.Dispose() : bmBS3.Dispose() : bmb4.Dispose() : bmBS4.Dispose()
+        f1.Dispose() : Graphics.Dispose()
 
     End Sub
 #End Region
