@@ -76,8 +76,9 @@ Partial Public Class Form1
             If MousePosition.Y > (he + CDbl(lodas)) And MousePosition.Y < (he + CDbl(mows) + CDbl(lodas)) Then
 
                 ' Operator keys do nothing unless the display holds a number: not while it is
-                ' empty or holds only a sign or the separator. Otherwise the pending operation runs first. Then only the new operator's flag is
-                ' set, and sign_Indicator = 1 makes the next digit replace the display.
+                ' empty or holds only a sign or the separator. Otherwise the pending operation
+                ' runs first. Then only the new operator's flag is set, and sign_Indicator = 1
+                ' makes the next digit replace the display.
                 If IsNumeric(displayText.Text) Then
                     Calculate()
                     reset_SignBits()
