@@ -4,24 +4,20 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Private Sub Panel2_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Panel2.MouseDown
-      ' These hold numbers as text. Where they meet a number with + or a comparison below, Visual
-      ' Basic turns them back into Double, so he + padBotWidth is an addition, not a join. The pad
-      ' is cut into 4 columns of toppanel and rows of PnlHight. With Panel2.Width 240, the columns
-      ' are 0–60, 60–120, 120–180 and 180–240.
-      Dim toppanel As String = Panel2.Width / 4
-      Dim PnlHight As String = Panel1.Height / 5
+      ' The pad is cut into 4 columns of columnWidth and rows of rowHeight. With Panel2.Width 240,
+      ' the columns are 0–60, 60–120, 120–180 and 180–240.
+      Dim columnWidth As Double = Panel2.Width / 4
+      Dim rowHeight As Double = Panel1.Height / 5
 
-      Dim padBotWidth As String
-      padBotWidth = (Screen.PrimaryScreen.Bounds.Height - Panel1.Height) / 4
-      ' This overwrites the line above, so the offset is where the client area begins on the
-      ' screen (on the phone, the taskbar's height). MousePosition is in screen coordinates, so he and this offset shift each row band.
-      padBotWidth = PointToScreen(Point.Empty).Y    
+      ' Where the client area begins on the screen (on the phone, the taskbar's height).
+      ' MousePosition is in screen coordinates, so he and this offset shift each row band.
+      Dim clientTop As Integer = PointToScreen(Point.Empty).Y
 
-      ' answer panel for date
+      ' answer panel for the title row, which opens the context menu
       If MousePosition.X > 0 And MousePosition.X < Panel2.Width Then
         ' Every band uses strict > and <, so a tap exactly on a cell border hits no cell.
-        If MousePosition.Y > he + padBotWidth And _
-            MousePosition.Y < PnlHight + he + padBotWidth Then
+        If MousePosition.Y > he + clientTop And _
+            MousePosition.Y < rowHeight + he + clientTop Then
           ' fD is set before p2p runs and cleared after the menu call, so p2p runs once with "D"
           ' and once with an empty string. The tap ends when the menu has closed, as MousePosition
           ' is then where an item was chosen.
@@ -35,9 +31,9 @@ Partial Public Class Form1
       End If
 
       ' answer panel for bitwise and
-      If MousePosition.X > 0 And MousePosition.X < toppanel Then
-        If MousePosition.Y > he + padBotWidth + PnlHight And _
-            MousePosition.Y < he + padBotWidth + 2 * PnlHight Then
+      If MousePosition.X > 0 And MousePosition.X < columnWidth Then
+        If MousePosition.Y > he + clientTop + rowHeight And _
+            MousePosition.Y < he + clientTop + 2 * rowHeight Then
           If IsNumeric(displayText.Text) Then
             ' Calculate runs before the flags are reset and the new one is set, so it still sees
             ' the operation chosen earlier.
@@ -54,9 +50,9 @@ Partial Public Class Form1
       End If
 
       ' answer panel for bit not
-      If MousePosition.X > toppanel And MousePosition.X < toppanel * 2 Then
-        If MousePosition.Y > he + padBotWidth + PnlHight And _
-            MousePosition.Y < he + padBotWidth + 2 * PnlHight Then
+      If MousePosition.X > columnWidth And MousePosition.X < columnWidth * 2 Then
+        If MousePosition.Y > he + clientTop + rowHeight And _
+            MousePosition.Y < he + clientTop + 2 * rowHeight Then
           If IsNumeric(displayText.Text) Then
             variable1 = CDbl(displayText.Text)
             ' Not on a Double converts it to Long first, then complements the bits. For example 5
@@ -73,9 +69,9 @@ Partial Public Class Form1
       End If
 
       ' answer panel for bitwise xor
-      If MousePosition.X > toppanel * 2 And MousePosition.X < toppanel * 3 Then
-        If MousePosition.Y > he + padBotWidth + PnlHight And _
-            MousePosition.Y < he + padBotWidth + 2 * PnlHight Then
+      If MousePosition.X > columnWidth * 2 And MousePosition.X < columnWidth * 3 Then
+        If MousePosition.Y > he + clientTop + rowHeight And _
+            MousePosition.Y < he + clientTop + 2 * rowHeight Then
           If IsNumeric(displayText.Text) Then
             Calculate()
             reset_SignBits()
@@ -90,9 +86,9 @@ Partial Public Class Form1
       End If
 
       ' answer panel for bitwise or
-      If MousePosition.X > toppanel * 3 And MousePosition.X < toppanel * 4 Then
-        If MousePosition.Y > he + padBotWidth + PnlHight And _
-            MousePosition.Y < he + padBotWidth + 2 * PnlHight Then
+      If MousePosition.X > columnWidth * 3 And MousePosition.X < columnWidth * 4 Then
+        If MousePosition.Y > he + clientTop + rowHeight And _
+            MousePosition.Y < he + clientTop + 2 * rowHeight Then
           If IsNumeric(displayText.Text) Then
             Calculate()
             reset_SignBits()
@@ -107,9 +103,9 @@ Partial Public Class Form1
       End If
 
       ' answer panel for log
-      If MousePosition.X > 0 And MousePosition.X < toppanel Then
-        If MousePosition.Y > he + padBotWidth + 2 * PnlHight And _
-             MousePosition.Y < he + padBotWidth + 3 * PnlHight Then
+      If MousePosition.X > 0 And MousePosition.X < columnWidth Then
+        If MousePosition.Y > he + clientTop + 2 * rowHeight And _
+             MousePosition.Y < he + clientTop + 3 * rowHeight Then
           If IsNumeric(displayText.Text) Then
             ' CDbl throws on text that is not a number. Log is the natural log, so 0 gives
             ' -Infinity and a negative value gives NaN.
@@ -125,9 +121,9 @@ Partial Public Class Form1
       End If
 
       ' answer panel for nCr
-      If MousePosition.X > toppanel And MousePosition.X < toppanel * 2 Then
-        If MousePosition.Y > he + padBotWidth + 2 * PnlHight And _
-             MousePosition.Y < he + padBotWidth + 3 * PnlHight Then
+      If MousePosition.X > columnWidth And MousePosition.X < columnWidth * 2 Then
+        If MousePosition.Y > he + clientTop + 2 * rowHeight And _
+             MousePosition.Y < he + clientTop + 3 * rowHeight Then
           If IsNumeric(displayText.Text) Then
             Calculate()
             reset_SignBits()
@@ -142,9 +138,9 @@ Partial Public Class Form1
       End If
 
       ' answer panel for nPr
-      If MousePosition.X > toppanel * 2 And MousePosition.X < toppanel * 3 Then
-        If MousePosition.Y > he + padBotWidth + 2 * PnlHight And _
-             MousePosition.Y < he + padBotWidth + 3 * PnlHight Then
+      If MousePosition.X > columnWidth * 2 And MousePosition.X < columnWidth * 3 Then
+        If MousePosition.Y > he + clientTop + 2 * rowHeight And _
+             MousePosition.Y < he + clientTop + 3 * rowHeight Then
           If IsNumeric(displayText.Text) Then
             Calculate()
             reset_SignBits()
@@ -159,9 +155,9 @@ Partial Public Class Form1
       End If
 
       ' answer panel for lg
-      If MousePosition.X > toppanel * 3 And MousePosition.X < toppanel * 4 Then
-        If MousePosition.Y > he + padBotWidth + 2 * PnlHight And _
-             MousePosition.Y < he + padBotWidth + 3 * PnlHight Then
+      If MousePosition.X > columnWidth * 3 And MousePosition.X < columnWidth * 4 Then
+        If MousePosition.Y > he + clientTop + 2 * rowHeight And _
+             MousePosition.Y < he + clientTop + 3 * rowHeight Then
           If IsNumeric(displayText.Text) Then
             displayText.Text = CStr(Log10(CDbl(displayText.Text)))
             nText()
@@ -174,9 +170,9 @@ Partial Public Class Form1
       End If
 
       ' answer panel for floor
-      If MousePosition.X > 0 And MousePosition.X < toppanel * 2 Then
-        If MousePosition.Y > he + padBotWidth + 3 * PnlHight And _
-            MousePosition.Y < he + padBotWidth + 4 * PnlHight Then
+      If MousePosition.X > 0 And MousePosition.X < columnWidth * 2 Then
+        If MousePosition.Y > he + clientTop + 3 * rowHeight And _
+            MousePosition.Y < he + clientTop + 4 * rowHeight Then
           If IsNumeric(displayText.Text) Then
             Dim abc As Double
             abc = CDbl(displayText.Text)
@@ -192,9 +188,9 @@ Partial Public Class Form1
       End If
 
       ' answer panel for ceiling
-      If MousePosition.X > toppanel * 2 And MousePosition.X < toppanel * 3 Then
-        If MousePosition.Y > he + padBotWidth + 3 * PnlHight And _
-            MousePosition.Y < he + padBotWidth + 4 * PnlHight Then
+      If MousePosition.X > columnWidth * 2 And MousePosition.X < columnWidth * 3 Then
+        If MousePosition.Y > he + clientTop + 3 * rowHeight And _
+            MousePosition.Y < he + clientTop + 4 * rowHeight Then
           If IsNumeric(displayText.Text) Then
             Dim abc As Double
             abc = CDbl(displayText.Text)
@@ -209,9 +205,9 @@ Partial Public Class Form1
       End If
 
       ' answer panel for factorial
-      If MousePosition.X > toppanel * 3 And MousePosition.X < toppanel * 4 Then
-        If MousePosition.Y > he + padBotWidth + 3 * PnlHight And _
-            MousePosition.Y < he + padBotWidth + 4 * PnlHight Then
+      If MousePosition.X > columnWidth * 3 And MousePosition.X < columnWidth * 4 Then
+        If MousePosition.Y > he + clientTop + 3 * rowHeight And _
+            MousePosition.Y < he + clientTop + 4 * rowHeight Then
           Dim dZ As Double
           If IsNumeric(displayText.Text) Then
             dZ = CDbl(displayText.Text)
@@ -228,9 +224,9 @@ Partial Public Class Form1
       End If
 
       ' answer panel for round
-      If MousePosition.X > 0 And MousePosition.X < toppanel * 2 Then
-        If MousePosition.Y > he + padBotWidth + 4 * PnlHight And _
-            MousePosition.Y < he + padBotWidth + 5 * PnlHight Then
+      If MousePosition.X > 0 And MousePosition.X < columnWidth * 2 Then
+        If MousePosition.Y > he + clientTop + 4 * rowHeight And _
+            MousePosition.Y < he + clientTop + 5 * rowHeight Then
           If IsNumeric(displayText.Text) Then
             Dim x As Double
             x = CDbl(displayText.Text)
@@ -246,9 +242,9 @@ Partial Public Class Form1
       End If
 
       ' answer panel for PI
-      If MousePosition.X > toppanel * 2 And MousePosition.X < toppanel * 3 Then
-        If MousePosition.Y > he + padBotWidth + 4 * PnlHight And _
-            MousePosition.Y < he + padBotWidth + 5 * PnlHight Then
+      If MousePosition.X > columnWidth * 2 And MousePosition.X < columnWidth * 3 Then
+        If MousePosition.Y > he + clientTop + 4 * rowHeight And _
+            MousePosition.Y < he + clientTop + 5 * rowHeight Then
           ' This replaces the display whether or not it was empty.
           displayText.Text = CStr(Math.PI)
           sign_Indicator = 1
@@ -259,9 +255,9 @@ Partial Public Class Form1
       End If
 
       ' answer panel for e
-      If MousePosition.X > toppanel * 3 And MousePosition.X < toppanel * 4 Then
-        If MousePosition.Y > he + padBotWidth + 4 * PnlHight And _
-            MousePosition.Y < he + padBotWidth + 5 * PnlHight Then
+      If MousePosition.X > columnWidth * 3 And MousePosition.X < columnWidth * 4 Then
+        If MousePosition.Y > he + clientTop + 4 * rowHeight And _
+            MousePosition.Y < he + clientTop + 5 * rowHeight Then
           ' Like PI, this replaces the display whether or not it was empty.
           displayText.Text = CStr(Math.E)
           sign_Indicator = 1

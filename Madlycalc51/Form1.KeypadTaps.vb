@@ -10,39 +10,38 @@ Partial Public Class Form1
     ''' ElseIf, and vibra() runs after every tap, even one that misses every key.
     ''' </summary>
     Private Sub Panel1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Panel1.MouseDown
-        ' Column width and row height are kept as strings and converted back with CDbl at each
-        ' use. For example, a panel 240 wide gives "60", so column 2 spans 120 to 180.
-        Dim wow As String = Panel1.Width / 4
-        Dim mows As String = Panel1.Height / 5
-        Dim var As Decimal
-        Dim var2 As Integer
-        Dim var3 As Char
+        ' The cell size. For example, a panel 240 wide gives columns 60 wide, so column 2 spans
+        ' 120 to 180.
+        Dim columnWidth As Double = Panel1.Width / 4
+        Dim rowHeight As Double = Panel1.Height / 5
+        Dim rounded As Decimal
+        Dim roundPlaces As Integer
+        Dim character As Char
 
-        Dim lodas As String = (Screen.PrimaryScreen.Bounds.Height - Panel1.Height) / 4
         ' Where the client area begins on the screen: on the phone the taskbar's height, for
         ' example 26. This value and he are added to every row bound.
-        lodas = PointToScreen(Point.Empty).Y
-        Dim ball As Integer = 0
+        Dim clientTop As Integer = PointToScreen(Point.Empty).Y
+        Dim keypadLeft As Integer = 0
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Then
-            ball = 0
+            keypadLeft = 0
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Then
 
             ' In the 90 and 270 degree orientations, the keypad is taken to start half the form
             ' width to the right.
-            ball = Me.Width / 2
+            keypadLeft = Me.Width / 2
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
-            ball = 0
+            keypadLeft = 0
 
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
 
-            ball = Me.Width / 2
+            keypadLeft = Me.Width / 2
         End If
         '------'1
-        If MousePosition.X > (0 + ball) And MousePosition.X < (CDbl(wow)) + ball Then
-            If MousePosition.Y > (he + CDbl(lodas)) And MousePosition.Y < (he + CDbl(mows) + CDbl(lodas)) Then
+        If MousePosition.X > (0 + keypadLeft) And MousePosition.X < columnWidth + keypadLeft Then
+            If MousePosition.Y > (he + clientTop) And MousePosition.Y < (he + rowHeight + clientTop) Then
 
                 displayText.Text = ""
                 ' Clear resets the display, both operands, memoryVariable and all operator flags.
@@ -52,8 +51,8 @@ Partial Public Class Form1
             End If
         End If
                 '------'2
-        If MousePosition.X > wow + ball And MousePosition.X < (CDbl(wow) * 2) + ball Then
-            If MousePosition.Y > (he + CDbl(lodas)) And MousePosition.Y < (he + CDbl(mows) + CDbl(lodas)) Then
+        If MousePosition.X > columnWidth + keypadLeft And MousePosition.X < (columnWidth * 2) + keypadLeft Then
+            If MousePosition.Y > (he + clientTop) And MousePosition.Y < (he + rowHeight + clientTop) Then
 
                 ' A lone "-" is removed here, and Exit Sub also skips vibra() for this tap.
                 If displayText.Text = "-" Then
@@ -72,8 +71,8 @@ Partial Public Class Form1
 
         End If
         '-------'3
-        If MousePosition.X > (CDbl(wow) * 2 + ball) And MousePosition.X < (CDbl(wow) * 3 + ball) Then
-            If MousePosition.Y > (he + CDbl(lodas)) And MousePosition.Y < (he + CDbl(mows) + CDbl(lodas)) Then
+        If MousePosition.X > (columnWidth * 2 + keypadLeft) And MousePosition.X < (columnWidth * 3 + keypadLeft) Then
+            If MousePosition.Y > (he + clientTop) And MousePosition.Y < (he + rowHeight + clientTop) Then
 
                 ' Operator keys do nothing unless the display holds a number: not while it is
                 ' empty or holds only a sign or the separator. Otherwise the pending operation
@@ -91,8 +90,8 @@ Partial Public Class Form1
 
         End If
         '---''4
-        If MousePosition.X > (CDbl(wow) * 3 + ball) And MousePosition.X < (CDbl(wow) * 4 + ball) Then
-            If MousePosition.Y > (he + CDbl(lodas)) And MousePosition.Y < (he + CDbl(mows) + CDbl(lodas)) Then
+        If MousePosition.X > (columnWidth * 3 + keypadLeft) And MousePosition.X < (columnWidth * 4 + keypadLeft) Then
+            If MousePosition.Y > (he + clientTop) And MousePosition.Y < (he + rowHeight + clientTop) Then
 
                 If IsNumeric(displayText.Text) Then
                     Calculate()
@@ -106,8 +105,8 @@ Partial Public Class Form1
 
         End If
         '----'5
-        If MousePosition.X > (0 + ball) And MousePosition.X < (CDbl(wow) + ball) Then
-            If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows)) And MousePosition.Y < (CDbl(mows) * 2 + he + CDbl(lodas)) Then
+        If MousePosition.X > (0 + keypadLeft) And MousePosition.X < (columnWidth + keypadLeft) Then
+            If MousePosition.Y > (he + clientTop + rowHeight) And MousePosition.Y < (rowHeight * 2 + he + clientTop) Then
 
                 ' Digit keys: when sign_Indicator is 0 the digit is appended. When it is 1, the
                 ' digit replaces the result shown and entry switches back to appending.
@@ -125,8 +124,8 @@ Partial Public Class Form1
             End If
         End If
         '-----'6
-        If MousePosition.X > (CDbl(wow) + ball) And MousePosition.X < (CDbl(wow) * 2 + ball) Then
-            If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows)) And MousePosition.Y < (CDbl(mows) * 2 + he + CDbl(lodas)) Then
+        If MousePosition.X > (columnWidth + keypadLeft) And MousePosition.X < (columnWidth * 2 + keypadLeft) Then
+            If MousePosition.Y > (he + clientTop + rowHeight) And MousePosition.Y < (rowHeight * 2 + he + clientTop) Then
 
                 If sign_Indicator = 0 Then
                     displayText.Text &= 8
@@ -142,8 +141,8 @@ Partial Public Class Form1
             End If
         End If
         '-----'7
-        If MousePosition.X > (CDbl(wow) * 2 + ball) And MousePosition.X < (CDbl(wow) * 3 + ball) Then
-            If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows)) And MousePosition.Y < (CDbl(mows) * 2 + he + CDbl(lodas)) Then
+        If MousePosition.X > (columnWidth * 2 + keypadLeft) And MousePosition.X < (columnWidth * 3 + keypadLeft) Then
+            If MousePosition.Y > (he + clientTop + rowHeight) And MousePosition.Y < (rowHeight * 2 + he + clientTop) Then
 
                 If sign_Indicator = 0 Then
                     displayText.Text &= 9
@@ -159,8 +158,8 @@ Partial Public Class Form1
             End If
         End If
         '-------'8
-        If MousePosition.X > (CDbl(wow) * 3 + ball) And MousePosition.X < (CDbl(wow) * 4 + ball) Then
-            If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows)) And MousePosition.Y < (CDbl(mows) * 2 + he + CDbl(lodas)) Then
+        If MousePosition.X > (columnWidth * 3 + keypadLeft) And MousePosition.X < (columnWidth * 4 + keypadLeft) Then
+            If MousePosition.Y > (he + clientTop + rowHeight) And MousePosition.Y < (rowHeight * 2 + he + clientTop) Then
 
                 If IsNumeric(displayText.Text) Then
                     variable2 = displayText.Text
@@ -174,8 +173,8 @@ Partial Public Class Form1
             End If
         End If
         '----------'9
-        If MousePosition.X > (0 + ball) And MousePosition.X < (CDbl(wow) + ball) Then
-            If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows * 2)) And MousePosition.Y < (CDbl(mows) * 3 + he + CDbl(lodas)) Then
+        If MousePosition.X > (0 + keypadLeft) And MousePosition.X < (columnWidth + keypadLeft) Then
+            If MousePosition.Y > (he + clientTop + rowHeight * 2) And MousePosition.Y < (rowHeight * 3 + he + clientTop) Then
 
                 If sign_Indicator = 0 Then
                     displayText.Text &= 4
@@ -191,8 +190,8 @@ Partial Public Class Form1
             End If
         End If
         '--------'10
-        If MousePosition.X > (CDbl(wow) + ball) And MousePosition.X < (CDbl(wow) * 2 + ball) Then
-            If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows * 2)) And MousePosition.Y < (CDbl(mows) * 3 + he + CDbl(lodas)) Then
+        If MousePosition.X > (columnWidth + keypadLeft) And MousePosition.X < (columnWidth * 2 + keypadLeft) Then
+            If MousePosition.Y > (he + clientTop + rowHeight * 2) And MousePosition.Y < (rowHeight * 3 + he + clientTop) Then
 
                 If sign_Indicator = 0 Then
                     displayText.Text &= 5
@@ -208,8 +207,8 @@ Partial Public Class Form1
             End If
         End If
         '-----------'11
-        If MousePosition.X > (CDbl(wow) * 2 + ball) And MousePosition.X < (CDbl(wow) * 3 + ball) Then
-            If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows * 2)) And MousePosition.Y < (CDbl(mows) * 3 + he + CDbl(lodas)) Then
+        If MousePosition.X > (columnWidth * 2 + keypadLeft) And MousePosition.X < (columnWidth * 3 + keypadLeft) Then
+            If MousePosition.Y > (he + clientTop + rowHeight * 2) And MousePosition.Y < (rowHeight * 3 + he + clientTop) Then
 
                 If sign_Indicator = 0 Then
                     displayText.Text &= 6
@@ -225,8 +224,8 @@ Partial Public Class Form1
             End If
         End If
         '----'12
-        If MousePosition.X > (CDbl(wow) * 3 + ball) And MousePosition.X < (CDbl(wow) * 4 + ball) Then
-            If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows * 2)) And MousePosition.Y < (CDbl(mows) * 3 + he + CDbl(lodas)) Then
+        If MousePosition.X > (columnWidth * 3 + keypadLeft) And MousePosition.X < (columnWidth * 4 + keypadLeft) Then
+            If MousePosition.Y > (he + clientTop + rowHeight * 2) And MousePosition.Y < (rowHeight * 3 + he + clientTop) Then
 
                 If IsNumeric(displayText.Text) Then
                     Calculate()
@@ -239,8 +238,8 @@ Partial Public Class Form1
             End If
         End If
         '-------'13
-        If MousePosition.X > (ball + 0) And MousePosition.X < (CDbl(wow) + ball) Then
-            If MousePosition.Y > (he + lodas + CDbl(mows * 3)) And MousePosition.Y < (CDbl(mows) * 4 + he + lodas) Then
+        If MousePosition.X > (keypadLeft + 0) And MousePosition.X < (columnWidth + keypadLeft) Then
+            If MousePosition.Y > (he + clientTop + rowHeight * 3) And MousePosition.Y < (rowHeight * 4 + he + clientTop) Then
 
                 If sign_Indicator = 0 Then
                     displayText.Text &= 1
@@ -256,8 +255,8 @@ Partial Public Class Form1
             End If
         End If
         '-----'14
-        If MousePosition.X > (CDbl(wow) + ball) And MousePosition.X < (CDbl(wow) * 2 + ball) Then
-            If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows * 3)) And MousePosition.Y < (CDbl(mows) * 4 + he + CDbl(lodas)) Then
+        If MousePosition.X > (columnWidth + keypadLeft) And MousePosition.X < (columnWidth * 2 + keypadLeft) Then
+            If MousePosition.Y > (he + clientTop + rowHeight * 3) And MousePosition.Y < (rowHeight * 4 + he + clientTop) Then
 
                 If sign_Indicator = 0 Then
                     displayText.Text &= 2
@@ -273,8 +272,8 @@ Partial Public Class Form1
             End If
         End If
         '-------'15
-        If MousePosition.X > (CDbl(wow) * 2 + ball) And MousePosition.X < (CDbl(wow) * 3 + ball) Then
-            If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows * 3)) And MousePosition.Y < (CDbl(mows) * 4 + he + CDbl(lodas)) Then
+        If MousePosition.X > (columnWidth * 2 + keypadLeft) And MousePosition.X < (columnWidth * 3 + keypadLeft) Then
+            If MousePosition.Y > (he + clientTop + rowHeight * 3) And MousePosition.Y < (rowHeight * 4 + he + clientTop) Then
 
                 If sign_Indicator = 0 Then
                     displayText.Text &= 3
@@ -290,9 +289,9 @@ Partial Public Class Form1
             End If
         End If
         '-----'16
-        If MousePosition.X > (CDbl(wow) * 3 + ball) And MousePosition.X < (CDbl(wow) * 4 + ball) Then
+        If MousePosition.X > (columnWidth * 3 + keypadLeft) And MousePosition.X < (columnWidth * 4 + keypadLeft) Then
             ' The equals key spans two rows, rows 3 and 4 of column 3.
-            If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows * 3)) And MousePosition.Y < (CDbl(mows) * 5 + he + CDbl(lodas)) Then
+            If MousePosition.Y > (he + clientTop + rowHeight * 3) And MousePosition.Y < (rowHeight * 5 + he + clientTop) Then
 
                 If IsNumeric(displayText.Text) Then
                     Calculate()
@@ -302,11 +301,11 @@ Partial Public Class Form1
                     ' converts to 0, so the result is not rounded. Math.Round throws for a place
                     ' count outside 0 to 28. A result that a Decimal cannot hold, such as Infinity
                     ' from 1 / 0, NaN or 1E+30, is shown unrounded.
-                    var2 = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "Round", Nothing)
-                    If var2 <> 0 AndAlso Decimal.TryParse(displayText.Text, Globalization.NumberStyles.Float, Nothing, var) Then
+                    roundPlaces = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "Round", Nothing)
+                    If roundPlaces <> 0 AndAlso Decimal.TryParse(displayText.Text, Globalization.NumberStyles.Float, Nothing, rounded) Then
                         ' Math.Round on a Decimal rounds midpoints to even. For example, 2.345
                         ' with 2 places gives 2.34, and 3.14159 gives 3.14.
-                        displayText.Text = Math.Round(var, var2)
+                        displayText.Text = Math.Round(rounded, roundPlaces)
                     End If
                     nText()
                 End If
@@ -317,9 +316,9 @@ Partial Public Class Form1
             End If
         End If
         '-------'17
-        If MousePosition.X > (0 + ball) And MousePosition.X < (CDbl(wow) * 2 + ball) Then
+        If MousePosition.X > (0 + keypadLeft) And MousePosition.X < (columnWidth * 2 + keypadLeft) Then
             ' The zero key spans the first two columns of the bottom row.
-            If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows * 4)) And MousePosition.Y < (CDbl(mows) * 5 + he + CDbl(lodas)) Then
+            If MousePosition.Y > (he + clientTop + rowHeight * 4) And MousePosition.Y < (rowHeight * 5 + he + clientTop) Then
 
                 If sign_Indicator = 0 Then
                     displayText.Text &= 0
@@ -335,22 +334,22 @@ Partial Public Class Form1
             End If
         End If
         '-------'18
-        If MousePosition.X > (CDbl(wow) * 2 + ball) And MousePosition.X < (CDbl(wow) * 3 + ball) Then
-            If MousePosition.Y > (he + CDbl(lodas) + CDbl(mows * 4)) And MousePosition.Y < (CDbl(mows) * 5 + he + CDbl(lodas)) Then
+        If MousePosition.X > (columnWidth * 2 + keypadLeft) And MousePosition.X < (columnWidth * 3 + keypadLeft) Then
+            If MousePosition.Y > (he + clientTop + rowHeight * 4) And MousePosition.Y < (rowHeight * 5 + he + clientTop) Then
 
-                Dim yy As Integer = 0
+                Dim hasSeparator As Integer = 0
                 ' A point typed right after an operator or equals is ignored. Otherwise it is
                 ' added only when the text does not already contain chart().
                 If sign_Indicator = 1 Then
                 Else
                     For n As Integer = 0 To displayText.Text.Count - 1
-                        var3 = displayText.Text(n)
-                        If CStr(var3) = chart() Then
-                            yy = 1
+                        character = displayText.Text(n)
+                        If CStr(character) = chart() Then
+                            hasSeparator = 1
                             nText()
                         End If
                     Next
-                    If Not yy = 1 Then
+                    If Not hasSeparator = 1 Then
                         displayText.Text &= chart()
                         nText()
                     End If

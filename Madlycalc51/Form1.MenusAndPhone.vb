@@ -5,27 +5,25 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Private Sub Form1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
-        Dim TaskbarHeight As String
-        TaskbarHeight = CStr(Me.PointToScreen(System.Drawing.Point.Empty).Y)
+        Dim clientTop As Integer = Me.PointToScreen(System.Drawing.Point.Empty).Y
         If System.Windows.Forms.Control.MousePosition.X > 0 And System.Windows.Forms.Control.MousePosition.X < Me.Width Then
             ' MousePosition is in screen coordinates, so where the client area begins (on the
             ' phone, the taskbar height) is added to confine the swipe to the top strip of height he.
-            If System.Windows.Forms.Control.MousePosition.Y > 0 + CDbl(TaskbarHeight) And System.Windows.Forms.Control.MousePosition.Y < he + CDbl(TaskbarHeight) Then
+            If System.Windows.Forms.Control.MousePosition.Y > 0 + clientTop And System.Windows.Forms.Control.MousePosition.Y < he + clientTop Then
                 ' The start X of the swipe is kept for MouseUp to compare against.
-                backspace = System.Windows.Forms.Control.MousePosition.X
+                swipeStartX = System.Windows.Forms.Control.MousePosition.X
             End If
         End If
         vibra()
     End Sub
 
     Private Sub Form1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
-        Dim TaskbarHeight As String
-        TaskbarHeight = CStr(Me.PointToScreen(System.Drawing.Point.Empty).Y)
+        Dim clientTop As Integer = Me.PointToScreen(System.Drawing.Point.Empty).Y
         If System.Windows.Forms.Control.MousePosition.X > 0 And System.Windows.Forms.Control.MousePosition.X < Me.Width Then
-            If System.Windows.Forms.Control.MousePosition.Y > 0 + CDbl(TaskbarHeight) And System.Windows.Forms.Control.MousePosition.Y < he + CDbl(TaskbarHeight) Then
+            If System.Windows.Forms.Control.MousePosition.Y > 0 + clientTop And System.Windows.Forms.Control.MousePosition.Y < he + clientTop Then
                 ' A swipe at least 25 px to the right deletes one character. For example, down at
                 ' 100 and up at 130 deletes.
-                If backspace + 25 <= System.Windows.Forms.Control.MousePosition.X Then
+                If swipeStartX + 25 <= System.Windows.Forms.Control.MousePosition.X Then
                     ' An empty display is skipped because Remove at index -1 would throw.
                     If displayText.Text.Length = 0 Then
                     Else
@@ -35,7 +33,7 @@ Partial Public Class Form1
                 End If
                 ' A swipe at least 25 px to the left clears the display. For example, down at 100
                 ' and up at 70 clears.
-                If backspace - 25 >= System.Windows.Forms.Control.MousePosition.X Then
+                If swipeStartX - 25 >= System.Windows.Forms.Control.MousePosition.X Then
                     If displayText.Text.Length = 0 Then
                     Else
                         displayText.Text = ""

@@ -107,7 +107,7 @@ Partial Public Class Form1
 
 
     Private razmer As Integer
-    Private backspace As Integer
+    Private swipeStartX As Integer
 
     Private fD As String = ""
 

@@ -26,7 +26,7 @@ Public Class Form2
     Dim shr As Integer = he / 2
     Dim an As String
     Dim vib As Integer = 0
-    Private backspace As Integer
+    Private swipeStartX As Integer
 
 
     Dim inputZ, otput As String
@@ -146,13 +146,13 @@ Public Class Form2
         ' MousePosition is in screen coordinates, while the band starts below the top bar. Where
         ' the client area begins on the screen is added to every Y test. For example, a taskbar
         ' 26 high gives an offset of 26.
-        Dim bckCoord As String = PointToScreen(Point.Empty).Y
+        Dim clientTop As Integer = PointToScreen(Point.Empty).Y
 
         If MousePosition.X > 0 And MousePosition.X < Me.Width Then
 
-            If MousePosition.Y > 0 + bckCoord And MousePosition.Y < he + bckCoord Then
+            If MousePosition.Y > 0 + clientTop And MousePosition.Y < he + clientTop Then
 
-                backspace = MousePosition.X
+                swipeStartX = MousePosition.X
 
             End If
         End If
@@ -166,24 +166,24 @@ Public Class Form2
 #Region "MouseUp"
     Private Sub Form2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseUp
 
-        Dim bckCoord As String = PointToScreen(Point.Empty).Y
+        Dim clientTop As Integer = PointToScreen(Point.Empty).Y
 
         If MousePosition.X > 0 And MousePosition.X < Me.Width Then
 
-            If MousePosition.Y > 0 + bckCoord And MousePosition.Y < he + bckCoord Then
+            If MousePosition.Y > 0 + clientTop And MousePosition.Y < he + clientTop Then
 
 
                 ' A drag of at least 25 pixels to the right across the band removes the last
                 ' character. A drag of at least 25 pixels to the left clears everything. Shorter
                 ' movements change nothing.
-                If backspace + 25 <= MousePosition.X Then
+                If swipeStartX + 25 <= MousePosition.X Then
                     If displayText.Text.Length <> 0 Then
                         displayText.Text = displayText.Text.Remove(displayText.Text.Length - 1, 1)
                         nText()
                     End If
                 End If
 
-                If backspace - 25 >= MousePosition.X Then
+                If swipeStartX - 25 >= MousePosition.X Then
                     If displayText.Text.Length <> 0 Then
                         displayText.Text = ""
                         nText()
@@ -678,37 +678,37 @@ Public Class Form2
 #Region "Panel1_MouseDown"
     Private Sub Panel1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Panel1.MouseDown
 
-        Dim div4wP1 As String = ((Panel1.Width) / 4)
-        Dim div5hP1 As String = ((Panel1.Height) / 5)
+        Dim div4wP1 As Double = ((Panel1.Width) / 4)
+        Dim div5hP1 As Double = ((Panel1.Height) / 5)
 
-        Dim p1x As String = ((Screen.PrimaryScreen.Bounds.Height - Panel1.Height) / 4)
-        Dim bckCoord As String = PointToScreen(Point.Empty).Y
+        Dim clientTop As Integer = PointToScreen(Point.Empty).Y
 
-        Dim orP1 As Integer = 0
+        Dim keypadLeft As Integer = 0
 
-        ' orP1 is the panel's left edge on screen. It is half the form width in orientations 1 and
-        ' 3, matching Form2_Resize.
+        ' keypadLeft is the panel's left edge on screen. It is half the form width in orientations
+        ' 1 and 3, matching Form2_Resize.
         If SystemSettings.ScreenOrientation = 0 Then
-            orP1 = 0
+            keypadLeft = 0
         End If
 
         If SystemSettings.ScreenOrientation = 1 Then
-            orP1 = Me.Width / 2
+            keypadLeft = Me.Width / 2
         End If
 
         If SystemSettings.ScreenOrientation = 2 Then
-            orP1 = 0
+            keypadLeft = 0
         End If
 
         If SystemSettings.ScreenOrientation = 3 Then
-            orP1 = Me.Width / 2
+            keypadLeft = Me.Width / 2
         End If
 
         ' MousePosition is in screen coordinates. Y is shifted by the display band (he) and the
-        ' top offset (bckCoord), and X by the panel's left edge (orP1), before it is compared with
-        ' the p1p grid. The comparisons are strict, so a tap exactly on a cell border hits no key.
-        If MousePosition.X > 0 + orP1 And MousePosition.X < div4wP1 + orP1 Then
-            If MousePosition.Y > he + bckCoord And MousePosition.Y < he + div5hP1 + bckCoord Then
+        ' top offset (clientTop), and X by the panel's left edge (keypadLeft), before it is
+        ' compared with the p1p grid. The comparisons are strict, so a tap exactly on a cell border
+        ' hits no key.
+        If MousePosition.X > 0 + keypadLeft And MousePosition.X < div4wP1 + keypadLeft Then
+            If MousePosition.Y > he + clientTop And MousePosition.Y < he + div5hP1 + clientTop Then
                 If opt = 0 Then
                     ' Chr(65) to Chr(70) append A to F, which are accepted only in hexadecimal
                     ' mode.
@@ -720,8 +720,8 @@ Public Class Form2
             End If
         End If
 
-        If MousePosition.X > div4wP1 + orP1 And MousePosition.X < div4wP1 * 2 + orP1 Then
-            If MousePosition.Y > he + bckCoord And MousePosition.Y < he + div5hP1 + bckCoord Then
+        If MousePosition.X > div4wP1 + keypadLeft And MousePosition.X < div4wP1 * 2 + keypadLeft Then
+            If MousePosition.Y > he + clientTop And MousePosition.Y < he + div5hP1 + clientTop Then
                 If opt = 0 Then
                     displayText.Text = displayText.Text & Chr(66)
                 End If
@@ -730,8 +730,8 @@ Public Class Form2
             End If
         End If
 
-        If MousePosition.X > div4wP1 * 2 + orP1 And MousePosition.X < div4wP1 * 3 + orP1 Then
-            If MousePosition.Y > he + bckCoord And MousePosition.Y < he + div5hP1 + bckCoord Then
+        If MousePosition.X > div4wP1 * 2 + keypadLeft And MousePosition.X < div4wP1 * 3 + keypadLeft Then
+            If MousePosition.Y > he + clientTop And MousePosition.Y < he + div5hP1 + clientTop Then
                 If opt = 0 Then
                     displayText.Text = displayText.Text & Chr(67)
                 End If
@@ -740,8 +740,8 @@ Public Class Form2
             End If
         End If
 
-        If MousePosition.X > div4wP1 * 3 + orP1 And MousePosition.X < div4wP1 * 4 + orP1 Then
-            If MousePosition.Y > he + bckCoord And MousePosition.Y < he + div5hP1 + bckCoord Then
+        If MousePosition.X > div4wP1 * 3 + keypadLeft And MousePosition.X < div4wP1 * 4 + keypadLeft Then
+            If MousePosition.Y > he + clientTop And MousePosition.Y < he + div5hP1 + clientTop Then
                 If opt = 0 Then
                     displayText.Text = displayText.Text & Chr(68)
                 End If
@@ -750,8 +750,8 @@ Public Class Form2
             End If
         End If
 
-        If MousePosition.X > 0 + orP1 And MousePosition.X < div4wP1 + orP1 Then
-            If MousePosition.Y > he + bckCoord + div5hP1 And MousePosition.Y < he + div5hP1 * 2 + bckCoord Then
+        If MousePosition.X > 0 + keypadLeft And MousePosition.X < div4wP1 + keypadLeft Then
+            If MousePosition.Y > he + clientTop + div5hP1 And MousePosition.Y < he + div5hP1 * 2 + clientTop Then
                 ' These opt checks must match the grey-out rules in p1p. Opt 0 accepts 0-9 and
                 ' A-F, opt 1 accepts 0-9, opt 2 accepts 0-7, and opt 3 accepts only 0 and 1. A
                 ' disabled key still sets fD and shows its pressed image but appends nothing.
@@ -764,10 +764,10 @@ Public Class Form2
             End If
         End If
 
-        If MousePosition.X > div4wP1 + orP1 And MousePosition.X < div4wP1 * 2 + orP1 Then
+        If MousePosition.X > div4wP1 + keypadLeft And MousePosition.X < div4wP1 * 2 + keypadLeft Then
 
 
-            If MousePosition.Y > he + bckCoord + div5hP1 And MousePosition.Y < he + div5hP1 * 2 + bckCoord Then
+            If MousePosition.Y > he + clientTop + div5hP1 And MousePosition.Y < he + div5hP1 * 2 + clientTop Then
                 If opt = 0 Or opt = 1 Then
 
                     displayText.Text = displayText.Text & 8
@@ -777,8 +777,8 @@ Public Class Form2
             End If
         End If
 
-        If MousePosition.X > div4wP1 * 2 + orP1 And MousePosition.X < div4wP1 * 3 + orP1 Then
-            If MousePosition.Y > he + bckCoord + div5hP1 And MousePosition.Y < he + div5hP1 * 2 + bckCoord Then
+        If MousePosition.X > div4wP1 * 2 + keypadLeft And MousePosition.X < div4wP1 * 3 + keypadLeft Then
+            If MousePosition.Y > he + clientTop + div5hP1 And MousePosition.Y < he + div5hP1 * 2 + clientTop Then
                 If opt = 0 Or opt = 1 Then
                     displayText.Text = displayText.Text & 9
                 End If
@@ -787,8 +787,8 @@ Public Class Form2
             End If
         End If
 
-        If MousePosition.X > div4wP1 * 3 + orP1 And MousePosition.X < div4wP1 * 4 + orP1 Then
-            If MousePosition.Y > he + bckCoord + div5hP1 And MousePosition.Y < he + div5hP1 * 2 + bckCoord Then
+        If MousePosition.X > div4wP1 * 3 + keypadLeft And MousePosition.X < div4wP1 * 4 + keypadLeft Then
+            If MousePosition.Y > he + clientTop + div5hP1 And MousePosition.Y < he + div5hP1 * 2 + clientTop Then
 
                 If opt = 0 Then
                     displayText.Text = displayText.Text & Chr(69)
@@ -798,8 +798,8 @@ Public Class Form2
             End If
         End If
 
-        If MousePosition.X > 0 + orP1 And MousePosition.X < div4wP1 + orP1 Then
-            If MousePosition.Y > he + bckCoord + div5hP1 * 2 And MousePosition.Y < he + div5hP1 * 3 + bckCoord Then
+        If MousePosition.X > 0 + keypadLeft And MousePosition.X < div4wP1 + keypadLeft Then
+            If MousePosition.Y > he + clientTop + div5hP1 * 2 And MousePosition.Y < he + div5hP1 * 3 + clientTop Then
 
                 If opt = 0 Or opt = 1 Or opt = 2 Then
                     displayText.Text = displayText.Text & 4
@@ -809,8 +809,8 @@ Public Class Form2
             End If
         End If
 
-        If MousePosition.X > div4wP1 + orP1 And MousePosition.X < div4wP1 * 2 + orP1 Then
-            If MousePosition.Y > he + bckCoord + div5hP1 * 2 And MousePosition.Y < he + div5hP1 * 3 + bckCoord Then
+        If MousePosition.X > div4wP1 + keypadLeft And MousePosition.X < div4wP1 * 2 + keypadLeft Then
+            If MousePosition.Y > he + clientTop + div5hP1 * 2 And MousePosition.Y < he + div5hP1 * 3 + clientTop Then
 
                 If opt = 0 Or opt = 1 Or opt = 2 Then
                     displayText.Text = displayText.Text & 5
@@ -820,8 +820,8 @@ Public Class Form2
             End If
         End If
 
-        If MousePosition.X > div4wP1 * 2 + orP1 And MousePosition.X < div4wP1 * 3 + orP1 Then
-            If MousePosition.Y > he + bckCoord + div5hP1 * 2 And MousePosition.Y < he + div5hP1 * 3 + bckCoord Then
+        If MousePosition.X > div4wP1 * 2 + keypadLeft And MousePosition.X < div4wP1 * 3 + keypadLeft Then
+            If MousePosition.Y > he + clientTop + div5hP1 * 2 And MousePosition.Y < he + div5hP1 * 3 + clientTop Then
                 If opt = 0 Or opt = 1 Or opt = 2 Then
                     displayText.Text = displayText.Text & 6
                 End If
@@ -830,8 +830,8 @@ Public Class Form2
             End If
         End If
 
-        If MousePosition.X > div4wP1 * 3 + orP1 And MousePosition.X < div4wP1 * 4 + orP1 Then
-            If MousePosition.Y > he + bckCoord + div5hP1 * 2 And MousePosition.Y < he + div5hP1 * 3 + bckCoord Then
+        If MousePosition.X > div4wP1 * 3 + keypadLeft And MousePosition.X < div4wP1 * 4 + keypadLeft Then
+            If MousePosition.Y > he + clientTop + div5hP1 * 2 And MousePosition.Y < he + div5hP1 * 3 + clientTop Then
                 If opt = 0 Then
                     displayText.Text = displayText.Text & Chr(70)
                 End If
@@ -841,8 +841,8 @@ Public Class Form2
             End If
         End If
 
-        If MousePosition.X > 0 + orP1 And MousePosition.X < div4wP1 + orP1 Then
-            If MousePosition.Y > he + bckCoord + div5hP1 * 3 And MousePosition.Y < he + div5hP1 * 4 + bckCoord Then
+        If MousePosition.X > 0 + keypadLeft And MousePosition.X < div4wP1 + keypadLeft Then
+            If MousePosition.Y > he + clientTop + div5hP1 * 3 And MousePosition.Y < he + div5hP1 * 4 + clientTop Then
                 ' 1 and 0 are appended in every mode.
                 displayText.Text = displayText.Text & 1
                 fD = "1"
@@ -850,8 +850,8 @@ Public Class Form2
             End If
         End If
 
-        If MousePosition.X > div4wP1 + orP1 And MousePosition.X < div4wP1 * 2 + orP1 Then
-            If MousePosition.Y > he + bckCoord + div5hP1 * 3 And MousePosition.Y < he + div5hP1 * 4 + bckCoord Then
+        If MousePosition.X > div4wP1 + keypadLeft And MousePosition.X < div4wP1 * 2 + keypadLeft Then
+            If MousePosition.Y > he + clientTop + div5hP1 * 3 And MousePosition.Y < he + div5hP1 * 4 + clientTop Then
                 If opt = 0 Or opt = 1 Or opt = 2 Then
 
                     displayText.Text = displayText.Text & 2
@@ -861,8 +861,8 @@ Public Class Form2
             End If
         End If
 
-        If MousePosition.X > div4wP1 * 2 + orP1 And MousePosition.X < div4wP1 * 3 + orP1 Then
-            If MousePosition.Y > he + bckCoord + div5hP1 * 3 And MousePosition.Y < he + div5hP1 * 4 + bckCoord Then
+        If MousePosition.X > div4wP1 * 2 + keypadLeft And MousePosition.X < div4wP1 * 3 + keypadLeft Then
+            If MousePosition.Y > he + clientTop + div5hP1 * 3 And MousePosition.Y < he + div5hP1 * 4 + clientTop Then
 
                 If opt = 0 Or opt = 1 Or opt = 2 Then
                     displayText.Text = displayText.Text & 3
@@ -872,8 +872,8 @@ Public Class Form2
             End If
         End If
 
-        If MousePosition.X > div4wP1 * 3 + orP1 And MousePosition.X < div4wP1 * 4 + orP1 Then
-            If MousePosition.Y > he + bckCoord + div5hP1 * 3 And MousePosition.Y < he + div5hP1 * 4 + bckCoord Then
+        If MousePosition.X > div4wP1 * 3 + keypadLeft And MousePosition.X < div4wP1 * 4 + keypadLeft Then
+            If MousePosition.Y > he + clientTop + div5hP1 * 3 And MousePosition.Y < he + div5hP1 * 4 + clientTop Then
 
                 displayText.Text = displayText.Text & 0
                 fD = "="
@@ -888,8 +888,8 @@ Public Class Form2
             ' the text follows opt: 0 with 16, 1 with 10, 2 with 8, 3 with 2. The second number is
             ' the one that key selects. If the call throws, the Catch below skips the rest of the
             ' block, so both opt and the text stay as they were.
-            If MousePosition.X > 0 + orP1 And MousePosition.X < div4wP1 + orP1 Then
-                If MousePosition.Y > he + bckCoord + div5hP1 * 4 And MousePosition.Y < he + div5hP1 * 5 + bckCoord Then
+            If MousePosition.X > 0 + keypadLeft And MousePosition.X < div4wP1 + keypadLeft Then
+                If MousePosition.Y > he + clientTop + div5hP1 * 4 And MousePosition.Y < he + div5hP1 * 5 + clientTop Then
 
                     ' An empty display skips the call, so the base key then only switches opt.
                     If displayText.Text <> "" Then
@@ -919,8 +919,8 @@ Public Class Form2
                 End If
             End If
 
-            If MousePosition.X > div4wP1 + orP1 And MousePosition.X < div4wP1 * 2 + orP1 Then
-                If MousePosition.Y > he + bckCoord + div5hP1 * 4 And MousePosition.Y < he + div5hP1 * 5 + bckCoord Then
+            If MousePosition.X > div4wP1 + keypadLeft And MousePosition.X < div4wP1 * 2 + keypadLeft Then
+                If MousePosition.Y > he + clientTop + div5hP1 * 4 And MousePosition.Y < he + div5hP1 * 5 + clientTop Then
 
                     If displayText.Text <> "" Then
                         If opt = 1 Then
@@ -945,8 +945,8 @@ Public Class Form2
                 End If
             End If
 
-            If MousePosition.X > div4wP1 * 2 + orP1 And MousePosition.X < div4wP1 * 3 + orP1 Then
-                If MousePosition.Y > he + bckCoord + div5hP1 * 4 And MousePosition.Y < he + div5hP1 * 5 + bckCoord Then
+            If MousePosition.X > div4wP1 * 2 + keypadLeft And MousePosition.X < div4wP1 * 3 + keypadLeft Then
+                If MousePosition.Y > he + clientTop + div5hP1 * 4 And MousePosition.Y < he + div5hP1 * 5 + clientTop Then
 
                     If displayText.Text <> "" Then
                         If opt = 1 Then
@@ -973,8 +973,8 @@ Public Class Form2
                 End If
             End If
 
-            If MousePosition.X > div4wP1 * 3 + orP1 And MousePosition.X < div4wP1 * 4 + orP1 Then
-                If MousePosition.Y > he + bckCoord + div5hP1 * 4 And MousePosition.Y < he + div5hP1 * 5 + bckCoord Then
+            If MousePosition.X > div4wP1 * 3 + keypadLeft And MousePosition.X < div4wP1 * 4 + keypadLeft Then
+                If MousePosition.Y > he + clientTop + div5hP1 * 4 And MousePosition.Y < he + div5hP1 * 5 + clientTop Then
 
                     If displayText.Text <> "" Then
                         If opt = 1 Then
