@@ -135,8 +135,6 @@ Partial Public Class Form1
         g.DrawString("Ceil", btnFont, Br, w / 2.5 + w * 1.7, h / 4 + 3 * h)
         g.DrawString("x!", btnFont, Br, w / 2.5 + w * 3, h / 4 + 3 * h)
 
-        Dim zn As String
-        zn = "Round"
         If fD = "" Then
             gfx.DrawImage(bs5, 0, h * 4 + 2, rectAreaLR, GraphicsUnit.Pixel)
             gfx.DrawImage(bs1, w * 2, h * 4 + 2, rectArea, GraphicsUnit.Pixel)
@@ -151,7 +149,7 @@ Partial Public Class Form1
         If fD = "E" Then
             gfx.DrawImage(b1, w * 3, h * 4 + 2, rectArea, GraphicsUnit.Pixel)
         End If
-        g.DrawString(zn, btnFont, Br, w / 2.5, h / 4 + 4 * h)
+        g.DrawString("Round", btnFont, Br, w / 2.5, h / 4 + 4 * h)
         g.DrawString("PI", btnFont, Br, w / 2.5 + w * 2, h / 4 + 4 * h)
         g.DrawString("E", btnFont, Br, w / 2.5 + w * 3, h / 4 + 4 * h)
         btnFont.Dispose() : Br.Dispose() : g.Dispose() : gfx.Dispose()

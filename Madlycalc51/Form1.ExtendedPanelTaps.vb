@@ -174,10 +174,8 @@ Partial Public Class Form1
         If MousePosition.Y > he + clientTop + 3 * rowHeight And _
             MousePosition.Y < he + clientTop + 4 * rowHeight Then
           If IsNumeric(displayText.Text) Then
-            Dim abc As Double
-            abc = CDbl(displayText.Text)
             ' Floor(-2.5) is -3, while Ceiling(-2.5) below is -2.
-            displayText.Text = CStr(Floor(abc))
+            displayText.Text = CStr(Floor(CDbl(displayText.Text)))
             nText()
           End If
           sign_Indicator = 1
@@ -192,9 +190,7 @@ Partial Public Class Form1
         If MousePosition.Y > he + clientTop + 3 * rowHeight And _
             MousePosition.Y < he + clientTop + 4 * rowHeight Then
           If IsNumeric(displayText.Text) Then
-            Dim abc As Double
-            abc = CDbl(displayText.Text)
-            displayText.Text = CStr(Ceiling(abc))
+            displayText.Text = CStr(Ceiling(CDbl(displayText.Text)))
             nText()
           End If
           sign_Indicator = 1
@@ -208,12 +204,8 @@ Partial Public Class Form1
       If MousePosition.X > columnWidth * 3 And MousePosition.X < columnWidth * 4 Then
         If MousePosition.Y > he + clientTop + 3 * rowHeight And _
             MousePosition.Y < he + clientTop + 4 * rowHeight Then
-          Dim dZ As Double
           If IsNumeric(displayText.Text) Then
-            dZ = CDbl(displayText.Text)
-            Dim ptt As Object
-            ptt = Factorial(dZ)
-            displayText.Text = CStr(ptt)
+            displayText.Text = CStr(Factorial(CDbl(displayText.Text)))
             nText()
           End If
           sign_Indicator = 1
@@ -228,10 +220,8 @@ Partial Public Class Form1
         If MousePosition.Y > he + clientTop + 4 * rowHeight And _
             MousePosition.Y < he + clientTop + 5 * rowHeight Then
           If IsNumeric(displayText.Text) Then
-            Dim x As Double
-            x = CDbl(displayText.Text)
             ' Round with no mode rounds halves to even, so 2.5 gives 2 and 3.5 gives 4.
-            displayText.Text = CStr(Round(x))
+            displayText.Text = CStr(Round(CDbl(displayText.Text)))
             nText()
           End If
           sign_Indicator = 1

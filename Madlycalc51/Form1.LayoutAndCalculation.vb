@@ -320,10 +320,6 @@ Partial Public Class Form1
 
     Private Sub MenuItem9_Click(ByVal s As Object, ByVal e As EventArgs) Handles MenuItem9.Click
         If IsNumeric(displayText.Text) Then
-
-            ' temp store displayText.Text
-            Dim tempStoreDisplayText As String = displayText.Text
-
             ' The text is converted to Double before dividing, so a display of "0" gives Double
             ' infinity rather than raising a divide-by-zero exception.
             displayText.Text = 1 / displayText.Text

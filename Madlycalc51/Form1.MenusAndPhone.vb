@@ -174,12 +174,12 @@ Partial Public Class Form1
         Dim iCount As Integer
         Dim m_ledCountInfo As New NotifyLedCountInfo
         Dim m_settings As New NotifyLedSettingsInfo
-        If NLedGetDeviceInfo(0, m_ledCountInfo) Then
+        If NLedGetDeviceInfo(NLED_COUNT_INFO_ID, m_ledCountInfo) Then
             iCount = m_ledCountInfo.cLeds
             m_settings.OffOnBlink = stat
             For i As Integer = 0 To iCount - 1
                 m_settings.LedNum = i
-                NLedSetDevice(2, m_settings)
+                NLedSetDevice(NLED_SETTINGS_INFO_ID, m_settings)
             Next
         Else
             Return False
@@ -189,9 +189,9 @@ Partial Public Class Form1
 
     Private Sub MenuItem28_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem28.Click
         ' Only portrait angles 0 and 2 toggle the panels; angles 1 and 3 are ignored.
-        If Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = 3 Or Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = 1 Then
+        If Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = Microsoft.WindowsCE.Forms.ScreenOrientation.Angle270 Or Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = Microsoft.WindowsCE.Forms.ScreenOrientation.Angle90 Then
         Else
-            If Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = 0 Or Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = 2 Then
+            If Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = Microsoft.WindowsCE.Forms.ScreenOrientation.Angle0 Or Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = Microsoft.WindowsCE.Forms.ScreenOrientation.Angle180 Then
                 If MenuItem28.Checked = 0 Then
                     ' Panel2 fills the form below the display strip of height he.
                     Panel2.Width = Me.Width
@@ -239,10 +239,10 @@ Partial Public Class Form1
         ' Between -2.5 and 0.2 the orientation is left unchanged, so small tilts do not flip the
         ' screen.
         If z < -2.5 Then
-            Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = 3
+            Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = Microsoft.WindowsCE.Forms.ScreenOrientation.Angle270
         End If
         If z > 0.2 Then
-            Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = 0
+            Microsoft.WindowsCE.Forms.SystemSettings.ScreenOrientation = Microsoft.WindowsCE.Forms.ScreenOrientation.Angle0
         End If
         ' The idle timer must be reset before it expires to keep the screen on.
         If MenuItem27.Checked = True Then
@@ -355,14 +355,14 @@ Partial Public Class Form1
     Private Sub MenuItem16_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
         ' Launch failures are swallowed, so a missing helper program does nothing.
         Try
-            Process.Start(IO.Path.Combine(pathOnly, "mns.exe"), CStr(1))
+            Process.Start(IO.Path.Combine(pathOnly, "mns.exe"), "1")
         Catch ex As Exception
         End Try
     End Sub
 
     Private Sub MenuItem32_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem32.Click
         Try
-            Process.Start(IO.Path.Combine(pathOnly, "setting.exe"), CStr(1))
+            Process.Start(IO.Path.Combine(pathOnly, "setting.exe"), "1")
         Catch ex As Exception
         End Try
     End Sub

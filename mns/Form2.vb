@@ -215,7 +215,7 @@ Public Class Form2
             ' Orientations 1 and 3 put the keypad on the right half beside the band. Orientations
             ' 0 and 2 give it the full width. In every case it starts below the display band of
             ' height he.
-            If SystemSettings.ScreenOrientation = 1 Then
+            If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Then
                 Panel1.Width = Me.Width / 2
                 Panel1.Height = Me.ClientSize.Height - he
                 Panel1.Left = Me.Width / 2
@@ -224,7 +224,7 @@ Public Class Form2
                 nText()
             End If
 
-            If SystemSettings.ScreenOrientation = 0 Then
+            If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Then
                 Panel1.Width = Me.Width
                 Panel1.Height = Me.ClientSize.Height - he
                 Panel1.Left = 0
@@ -234,7 +234,7 @@ Public Class Form2
                 nText()
             End If
 
-            If SystemSettings.ScreenOrientation = 3 Then
+            If SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
                 Panel1.Width = Me.Width / 2
                 Panel1.Height = Me.ClientSize.Height - he
                 Panel1.Left = Me.Width / 2
@@ -243,7 +243,7 @@ Public Class Form2
                 nText()
             End If
 
-            If SystemSettings.ScreenOrientation = 2 Then
+            If SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
                 Panel1.Width = Me.Width
                 Panel1.Height = Me.ClientSize.Height - he
                 Panel1.Left = 0
@@ -337,7 +337,7 @@ Public Class Form2
 
         ' Portrait: a screen 240 wide gets Width/10, and every other width gets Width/22 because
         ' the second If's Else always runs. For example, 240/10 = 24.
-        If SystemSettings.ScreenOrientation = 0 Or SystemSettings.ScreenOrientation = 2 Then
+        If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
             If Screen.PrimaryScreen.Bounds.Width = 480 Then
                 XX = Me.Width / 22
             End If
@@ -350,7 +350,7 @@ Public Class Form2
 
         ' Landscape: the keypad uses half the form width. A screen 640 wide gets Width/2/27, one
         ' 400 wide Width/2/15, and every other width Width/2/25.
-        If SystemSettings.ScreenOrientation = 1 Or SystemSettings.ScreenOrientation = 3 Then
+        If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
             If Screen.PrimaryScreen.Bounds.Width = 640 Then
                 XX = Me.Width / 2 / 27
             ElseIf Screen.PrimaryScreen.Bounds.Width = 400 Then
@@ -360,13 +360,13 @@ Public Class Form2
             End If
         End If
 
-        If SystemSettings.ScreenOrientation = 0 Or SystemSettings.ScreenOrientation = 2 Then
+        If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
             bmb1.Dispose() : bmBS1.Dispose()
             bmb1 = New Bitmap((pathOnly & "\themes\" & thPath & "\b1.png").Replace("\", "/"))
             bmBS1 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs1.png").Replace("\", "/"))
         End If
 
-        If SystemSettings.ScreenOrientation = 3 Or SystemSettings.ScreenOrientation = 1 Then
+        If SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Then
             bmb1.Dispose() : bmBS1.Dispose()
             bmb1 = New Bitmap((pathOnly & "\themes\" & thPath & "\b2.png").Replace("\", "/"))
             bmBS1 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs2.png").Replace("\", "/"))
@@ -579,12 +579,12 @@ Public Class Form2
         End If
 
         Dim imageRec3 As New Rectangle(0, 0, div4wP1, div5hP1 * 2)
-        If SystemSettings.ScreenOrientation = 0 Or SystemSettings.ScreenOrientation = 2 Then
+        If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
             bmb3 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs3.png").Replace("\", "/"))
             bmBS3 = New Bitmap((pathOnly & "\themes\" & thPath & "\b3.png").Replace("\", "/"))
         End If
 
-        If SystemSettings.ScreenOrientation = 3 Or SystemSettings.ScreenOrientation = 1 Then
+        If SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Then
 
             bmb3 = New Bitmap((pathOnly & "\themes\" & thPath & "\b6.png").Replace("\", "/"))
             bmBS3 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs6.png").Replace("\", "/"))
@@ -602,12 +602,12 @@ Public Class Form2
 
 
         Dim imageRec4 As New Rectangle(0, 0, div4wP1 * 2, div5hP1)
-        If SystemSettings.ScreenOrientation = 0 Or SystemSettings.ScreenOrientation = 2 Then
+        If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
             bmb4 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs4.png").Replace("\", "/"))
             bmBS4 = New Bitmap((pathOnly & "\themes\" & thPath & "\b4.png").Replace("\", "/"))
         End If
 
-        If SystemSettings.ScreenOrientation = 3 Or SystemSettings.ScreenOrientation = 1 Then
+        If SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Then
             bmb4 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs5.png").Replace("\", "/"))
             bmBS4 = New Bitmap((pathOnly & "\themes\" & thPath & "\b5.png").Replace("\", "/"))
 
@@ -687,19 +687,19 @@ Public Class Form2
 
         ' keypadLeft is the panel's left edge on screen. It is half the form width in orientations
         ' 1 and 3, matching Form2_Resize.
-        If SystemSettings.ScreenOrientation = 0 Then
+        If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Then
             keypadLeft = 0
         End If
 
-        If SystemSettings.ScreenOrientation = 1 Then
+        If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Then
             keypadLeft = Me.Width / 2
         End If
 
-        If SystemSettings.ScreenOrientation = 2 Then
+        If SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
             keypadLeft = 0
         End If
 
-        If SystemSettings.ScreenOrientation = 3 Then
+        If SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
             keypadLeft = Me.Width / 2
         End If
 
