@@ -25,26 +25,26 @@ Partial Public Class Form1
         Dim rectArea As Rectangle = New Rectangle(0, 0, w, h)
         Dim rec As Rectangle = New Rectangle(0, 0, Panel2.Width, h)
         ' bs7.png and b7.png are opened here in every orientation, so both must exist in the theme
-        ' folder. b7 holds a bs*.png file and is drawn when fD is empty.
-        Dim b7 As Bitmap = New Bitmap((pathOnly & "\themes\" & thPath & "\bs7.png").Replace("\", "/"))
-        Dim bs7 As Bitmap = New Bitmap((pathOnly & "\themes\" & thPath & "\b7.png").Replace("\", "/"))
+        ' folder.
+        Dim bs7 As Bitmap = New Bitmap((pathOnly & "\themes\" & thPath & "\bs7.png").Replace("\", "/"))
+        Dim b7 As Bitmap = New Bitmap((pathOnly & "\themes\" & thPath & "\b7.png").Replace("\", "/"))
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
-            b7.Dispose() : bs7.Dispose()
-            b7 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs8.png").Replace("\", "/"))
-            bs7 = New Bitmap((pathOnly & "\themes\" & thPath & "\b8.png").Replace("\", "/"))
+            bs7.Dispose() : b7.Dispose()
+            bs7 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs8.png").Replace("\", "/"))
+            b7 = New Bitmap((pathOnly & "\themes\" & thPath & "\b8.png").Replace("\", "/"))
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
-            b7.Dispose() : bs7.Dispose()
-            b7 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs7.png").Replace("\", "/"))
-            bs7 = New Bitmap((pathOnly & "\themes\" & thPath & "\b7.png").Replace("\", "/"))
+            bs7.Dispose() : b7.Dispose()
+            bs7 = New Bitmap((pathOnly & "\themes\" & thPath & "\bs7.png").Replace("\", "/"))
+            b7 = New Bitmap((pathOnly & "\themes\" & thPath & "\b7.png").Replace("\", "/"))
         End If
         ' An empty fD draws every key at rest. A key name draws only that key pressed, over
         ' whatever the last full draw left.
         If fD = "" Then
-            gfx.DrawImage(b7, 0, 0, rec, GraphicsUnit.Pixel)
+            gfx.DrawImage(bs7, 0, 0, rec, GraphicsUnit.Pixel)
         End If
         If fD = "D" Then
-            gfx.DrawImage(bs7, 0, 0, rec, GraphicsUnit.Pixel)
+            gfx.DrawImage(b7, 0, 0, rec, GraphicsUnit.Pixel)
         End If
         If fD = "" Then
             ' This DrawImage overload copies the top-left w by h pixels of the bitmap without
@@ -153,7 +153,7 @@ Partial Public Class Form1
         g.DrawString("PI", btnFont, Br, w / 2.5 + w * 2, h / 4 + 4 * h)
         g.DrawString("E", btnFont, Br, w / 2.5 + w * 3, h / 4 + 4 * h)
         btnFont.Dispose() : Br.Dispose() : g.Dispose() : gfx.Dispose()
-        b1.Dispose() : bs1.Dispose() : b7.Dispose() : bs7.Dispose() : b5.Dispose() : bs5.Dispose()
+        b1.Dispose() : bs1.Dispose() : bs7.Dispose() : b7.Dispose() : b5.Dispose() : bs5.Dispose()
     End Sub
     Private Sub Panel1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Panel1.MouseUp
         ' Releasing on Panel1 clears fD, the pressed-key name p2p reads, before p1p runs.

@@ -10,7 +10,7 @@ Partial Public Class Form1
     Private Sub p1p()
         Dim panelGfx As Graphics = Panel1.CreateGraphics()
         Dim textGfx As Graphics
-        Dim b As Integer
+        Dim keyFontSize As Integer
         ' These loads run before the orientation checks, so b1.png and bs1.png must exist in the
         ' theme folder even in landscape, where they are replaced.
         Dim pic1d As Bitmap = New Bitmap((pathOnly & "\themes\" & thPath & "\bs1.png").Replace("\", "/"))
@@ -19,27 +19,27 @@ Partial Public Class Form1
         ' result is rounded to an Integer point size.
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
             If Screen.PrimaryScreen.Bounds.Width = 480 Then
-                b = Width / 22
+                keyFontSize = Width / 22
             End If
             If Screen.PrimaryScreen.Bounds.Width = 240 Then
                 ' A 240-wide form gives 240 / 10 = 24.
-                b = Width / 10
+                keyFontSize = Width / 10
             Else
                 ' A 480-wide form gives 480 / 22 = 21.8, stored as 22.
-                b = Width / 22
+                keyFontSize = Width / 22
             End If
 
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
             If Screen.PrimaryScreen.Bounds.Width = 640 Then
-                b = Width / 2 / 27
+                keyFontSize = Width / 2 / 27
             ElseIf Screen.PrimaryScreen.Bounds.Width = 400 Then
                 ' A 400-wide form gives 400 / 2 / 15 = 13.3, stored as 13.
-                b = Width / 2 / 15
+                keyFontSize = Width / 2 / 15
             Else
                 ' Landscape halves the width first, e.g. a 480-wide form gives 480 / 2 / 25 =
                 ' 9.6, stored as 10.
-                b = Width / 2 / 25
+                keyFontSize = Width / 2 / 25
             End If
         End If
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
@@ -76,7 +76,7 @@ Partial Public Class Form1
         If fD = "*" Then panelGfx.DrawImage(pic1u, pW * 3, 0, rec1d, GraphicsUnit.Pixel) ' sym "x"
         textGfx = Panel1.CreateGraphics()
         ' styleTXT converts to a FontStyle, e.g. 1 gives bold.
-        Dim btnFont As Font = New Font("Courier New", b, styleTXT)
+        Dim btnFont As Font = New Font("Courier New", keyFontSize, styleTXT)
         ' colorARGB must convert to a single Integer ARGB value.
         Dim Br As SolidBrush = New SolidBrush(Color.FromArgb(colorARGB))
         ' Labels go on after their row's images so the images do not cover them; each sits 40%

@@ -14,7 +14,7 @@ Partial Public Class Form1
         ' 120 to 180.
         Dim columnWidth As Double = Panel1.Width / 4
         Dim rowHeight As Double = Panel1.Height / 5
-        Dim rounded As Decimal
+        Dim number As Decimal
         Dim roundPlaces As Integer
         Dim character As Char
 
@@ -302,10 +302,10 @@ Partial Public Class Form1
                     ' count outside 0 to 28. A result that a Decimal cannot hold, such as Infinity
                     ' from 1 / 0, NaN or 1E+30, is shown unrounded.
                     roundPlaces = Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "Round", Nothing)
-                    If roundPlaces <> 0 AndAlso Decimal.TryParse(displayText.Text, Globalization.NumberStyles.Float, Nothing, rounded) Then
+                    If roundPlaces <> 0 AndAlso Decimal.TryParse(displayText.Text, Globalization.NumberStyles.Float, Nothing, number) Then
                         ' Math.Round on a Decimal rounds midpoints to even. For example, 2.345
                         ' with 2 places gives 2.34, and 3.14159 gives 3.14.
-                        displayText.Text = Math.Round(rounded, roundPlaces)
+                        displayText.Text = Math.Round(number, roundPlaces)
                     End If
                     nText()
                 End If

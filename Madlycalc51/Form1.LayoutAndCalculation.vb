@@ -59,8 +59,8 @@ Partial Public Class Form1
         End If
 
         '-------
-        Dim bit1 As Boolean
-        bit1 = False
+        Dim themeFound As Boolean
+        themeFound = False
 
         ' The folder always starts from t1, and at most one resolution suffix is appended below.
         thPath = "t1"
@@ -68,15 +68,15 @@ Partial Public Class Form1
         ' The string literals are converted to numbers for comparison. The size pairs never
         ' overlap, so for example 480 x 640 yields "t1\VGA". Any size not listed falls back to
         ' "\Other".
-        If Screen.PrimaryScreen.Bounds.Height = "640" And Screen.PrimaryScreen.Bounds.Width = "480" Then thPath = thPath & "\VGA" : bit1 = True
-        If Screen.PrimaryScreen.Bounds.Height = "480" And Screen.PrimaryScreen.Bounds.Width = "640" Then thPath = thPath & "\VGA" : bit1 = True
-        If Screen.PrimaryScreen.Bounds.Height = "320" And Screen.PrimaryScreen.Bounds.Width = "240" Then thPath = thPath & "\QVGA" : bit1 = True
-        If Screen.PrimaryScreen.Bounds.Height = "240" And Screen.PrimaryScreen.Bounds.Width = "320" Then thPath = thPath & "\QVGA" : bit1 = True
-        If Screen.PrimaryScreen.Bounds.Height = "320" And Screen.PrimaryScreen.Bounds.Width = "320" Then thPath = thPath & "\SQVGA" : bit1 = True
-        If Screen.PrimaryScreen.Bounds.Height = "240" And Screen.PrimaryScreen.Bounds.Width = "400" Then thPath = thPath & "\WQVGA" : bit1 = True
-        If Screen.PrimaryScreen.Bounds.Height = "400" And Screen.PrimaryScreen.Bounds.Width = "240" Then thPath = thPath & "\WQVGA" : bit1 = True
-        If Screen.PrimaryScreen.Bounds.Height = "480" And Screen.PrimaryScreen.Bounds.Width = "480" Then thPath = thPath & "\SVGA" : bit1 = True
-        If bit1 = False Then thPath = thPath & "\Other"
+        If Screen.PrimaryScreen.Bounds.Height = "640" And Screen.PrimaryScreen.Bounds.Width = "480" Then thPath = thPath & "\VGA" : themeFound = True
+        If Screen.PrimaryScreen.Bounds.Height = "480" And Screen.PrimaryScreen.Bounds.Width = "640" Then thPath = thPath & "\VGA" : themeFound = True
+        If Screen.PrimaryScreen.Bounds.Height = "320" And Screen.PrimaryScreen.Bounds.Width = "240" Then thPath = thPath & "\QVGA" : themeFound = True
+        If Screen.PrimaryScreen.Bounds.Height = "240" And Screen.PrimaryScreen.Bounds.Width = "320" Then thPath = thPath & "\QVGA" : themeFound = True
+        If Screen.PrimaryScreen.Bounds.Height = "320" And Screen.PrimaryScreen.Bounds.Width = "320" Then thPath = thPath & "\SQVGA" : themeFound = True
+        If Screen.PrimaryScreen.Bounds.Height = "240" And Screen.PrimaryScreen.Bounds.Width = "400" Then thPath = thPath & "\WQVGA" : themeFound = True
+        If Screen.PrimaryScreen.Bounds.Height = "400" And Screen.PrimaryScreen.Bounds.Width = "240" Then thPath = thPath & "\WQVGA" : themeFound = True
+        If Screen.PrimaryScreen.Bounds.Height = "480" And Screen.PrimaryScreen.Bounds.Width = "480" Then thPath = thPath & "\SVGA" : themeFound = True
+        If themeFound = False Then thPath = thPath & "\Other"
 
         p1p()
         p2p()
@@ -237,15 +237,15 @@ Partial Public Class Form1
             displayText.Text = Sqrt(displayText.Text)
 
             ' rounding
-            Dim d1 As System.Decimal
+            Dim number As System.Decimal
             ' CInt of a missing registry value is 0, which leaves the result unrounded. Decimal
             ' rounding accepts only 0 to 28 places, and other values make Round throw. NaN is
             ' shown unrounded.
-            Dim rd As Integer = CInt(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "Round", Nothing))
-            If rd <> 0 AndAlso Decimal.TryParse(displayText.Text, Globalization.NumberStyles.Float, Nothing, d1) Then
+            Dim roundPlaces As Integer = CInt(Microsoft.Win32.Registry.GetValue("HKEY_CURRENT_USER\Software\madly calc\calc", "Round", Nothing))
+            If roundPlaces <> 0 AndAlso Decimal.TryParse(displayText.Text, Globalization.NumberStyles.Float, Nothing, number) Then
                 ' The setting is read again on every square root, so a registry change takes effect
                 ' without restarting.
-                displayText.Text = Round(d1, rd)
+                displayText.Text = Round(number, roundPlaces)
             End If
 
             nText()
@@ -579,8 +579,8 @@ Partial Public Class Form1
             End If
         End If
         If e.KeyCode = Keys.Decimal Then
-            Dim c As Char
-            Dim bit As Integer = 0
+            Dim character As Char
+            Dim hasSeparator As Integer = 0
             ' No separator is accepted right after an operator, before a new digit is typed.
             If sign_Indicator = 1 Then
                 Return
@@ -588,14 +588,14 @@ Partial Public Class Form1
             ' Only one separator is allowed per number. If one is already present, the key is
             ' ignored.
             For x = 0 To displayText.Text.Count - 1
-                c = displayText.Text.Chars(x)
-                If c = chart() Then
-                    bit = 1
+                character = displayText.Text.Chars(x)
+                If character = chart() Then
+                    hasSeparator = 1
                     nText()
                 End If
             Next
 
-            If bit = 1 Then
+            If hasSeparator = 1 Then
                 Return
             End If
 

@@ -262,51 +262,51 @@ Public Class Form2
     ''' kept between paints.
     ''' </summary>
     Private Sub nText()
-        Dim hee As Integer = he / 2
+        Dim halfHe As Integer = he / 2
 
 
-        Dim font As Font
-        Dim font2 As Font = _
-       New Font("Courier New", hee, styleTXT)
+        Dim textFont As Font
+        Dim bigFont As Font = _
+       New Font("Courier New", halfHe, styleTXT)
 
 
-        font = New Drawing.Font("Courier New", shr, styleTXT)
+        textFont = New Drawing.Font("Courier New", shr, styleTXT)
         Dim Graphics As Graphics = Me.CreateGraphics
         Dim bmp As New Bitmap((pathOnly & "\themes\" & thPath & "\ds4.png").Replace("\", "/"))
         Dim shownFont As Font
         Dim displayBrush As New SolidBrush(Color.FromArgb(colorDisplayARGB))
         Graphics.DrawImage(bmp, 0, 0) 'draw the image at co-ordinates 0,0
 
-        Dim sf As New SizeF
-        sf = Graphics.MeasureString(displayText.Text, font)
-        Dim sh As New SizeF
-        sh = Graphics.MeasureString(displayText.Text, font2)
+        Dim textSize As New SizeF
+        textSize = Graphics.MeasureString(displayText.Text, textFont)
+        Dim bigTextSize As New SizeF
+        bigTextSize = Graphics.MeasureString(displayText.Text, bigFont)
 
         ' The text is first measured at he/2. If it fits the form width, it is drawn at that size
         ' and centred at he/2. Otherwise it drops to he/4. With he = 40 that means 20 pt or 10 pt.
         ' shr keeps the last size chosen.
-        If Me.Width > sh.Width Then
+        If Me.Width > bigTextSize.Width Then
 
             shr = he / 2
-            font.Dispose()
-            font = New Drawing.Font("Courier New", shr, styleTXT)
-            sf = Graphics.MeasureString(displayText.Text, font)
+            textFont.Dispose()
+            textFont = New Drawing.Font("Courier New", shr, styleTXT)
+            textSize = Graphics.MeasureString(displayText.Text, textFont)
 
             shownFont = New Font("Courier New", shr, styleTXT2)
-            Graphics.DrawString(displayText.Text, shownFont, displayBrush, Me.Width - sf.Width, shr - sf.Height / 2)
+            Graphics.DrawString(displayText.Text, shownFont, displayBrush, Me.Width - textSize.Width, shr - textSize.Height / 2)
         End If
 
-        If Me.Width <= sh.Width Then
+        If Me.Width <= bigTextSize.Width Then
 
             shr = he / 4
-            font.Dispose()
-            font = New Drawing.Font("Courier New", shr, styleTXT)
-            sf = Graphics.MeasureString(displayText.Text, font)
+            textFont.Dispose()
+            textFont = New Drawing.Font("Courier New", shr, styleTXT)
+            textSize = Graphics.MeasureString(displayText.Text, textFont)
 
             shownFont = New Font("Courier New", shr, styleTXT2)
-            Graphics.DrawString(displayText.Text, shownFont, displayBrush, Me.Width - sf.Width, hee - sf.Height / 2)
+            Graphics.DrawString(displayText.Text, shownFont, displayBrush, Me.Width - textSize.Width, halfHe - textSize.Height / 2)
         End If
-        font.Dispose() : font2.Dispose() : shownFont.Dispose() : displayBrush.Dispose() : bmp.Dispose() : Graphics.Dispose()
+        textFont.Dispose() : bigFont.Dispose() : shownFont.Dispose() : displayBrush.Dispose() : bmp.Dispose() : Graphics.Dispose()
 
 
     End Sub
@@ -330,7 +330,7 @@ Public Class Form2
     Private Sub p1p()
 
 
-        Dim XX As Integer
+        Dim keyFontSize As Integer
         Dim Graphics As Graphics = Panel1.CreateGraphics
         Dim bmBS1 As New Bitmap((pathOnly & "\themes\" & thPath & "\bs1.png").Replace("\", "/"))
         Dim bmb1 As New Bitmap((pathOnly & "\themes\" & thPath & "\b1.png").Replace("\", "/"))
@@ -339,12 +339,12 @@ Public Class Form2
         ' the second If's Else always runs. For example, 240/10 = 24.
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle0 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle180 Then
             If Screen.PrimaryScreen.Bounds.Width = 480 Then
-                XX = Me.Width / 22
+                keyFontSize = Me.Width / 22
             End If
             If Screen.PrimaryScreen.Bounds.Width = 240 Then
-                XX = Me.Width / 10
+                keyFontSize = Me.Width / 10
             Else
-                XX = Me.Width / 22
+                keyFontSize = Me.Width / 22
             End If
         End If
 
@@ -352,11 +352,11 @@ Public Class Form2
         ' 400 wide Width/2/15, and every other width Width/2/25.
         If SystemSettings.ScreenOrientation = ScreenOrientation.Angle90 Or SystemSettings.ScreenOrientation = ScreenOrientation.Angle270 Then
             If Screen.PrimaryScreen.Bounds.Width = 640 Then
-                XX = Me.Width / 2 / 27
+                keyFontSize = Me.Width / 2 / 27
             ElseIf Screen.PrimaryScreen.Bounds.Width = 400 Then
-                XX = Me.Width / 2 / 15
+                keyFontSize = Me.Width / 2 / 15
             Else
-                XX = Me.Width / 2 / 25
+                keyFontSize = Me.Width / 2 / 25
             End If
         End If
 
@@ -387,41 +387,41 @@ Public Class Form2
         ' Cells from top to bottom: "c" "+-" "/" "*" for A-D, "7" "8" "9" "-" for 7 8 9 E, "4" "5"
         ' "6" "+" for 4 5 6 F, "1" "2" "3" "=" for 1 2 3 0, then "hex" "dec" "oct" "bin".
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, 0, 0, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, 0, 0, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "c" Then
-            Graphics.DrawImage(BMB1, 0, 0, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, 0, 0, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, div4wP1, 0, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, div4wP1, 0, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "+-" Then
-            Graphics.DrawImage(BMB1, div4wP1, 0, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, div4wP1, 0, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, div4wP1 * 2, 0, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, div4wP1 * 2, 0, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "/" Then
-            Graphics.DrawImage(BMB1, div4wP1 * 2, 0, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, div4wP1 * 2, 0, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, div4wP1 * 3, 0, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, div4wP1 * 3, 0, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "*" Then
-            Graphics.DrawImage(BMB1, div4wP1 * 3, 0, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, div4wP1 * 3, 0, imageRec1, GraphicsUnit.Pixel)
         End If
 
         'BUTTONS
         Dim f1 As Graphics = Panel1.CreateGraphics
-        Dim keyFont As New Font("Courier New", XX, styleTXT)
-        Dim baseFont As New Font("Courier New", CSng(XX / 2), styleTXT)
+        Dim keyFont As New Font("Courier New", keyFontSize, styleTXT)
+        Dim baseFont As New Font("Courier New", CSng(keyFontSize / 2), styleTXT)
         Dim keyBrush As New SolidBrush(Color.FromArgb(colorARGB))
         Dim greyBrush As New SolidBrush(Color.DarkGray)
         Dim markBrush As New SolidBrush(Color.Black)
@@ -441,35 +441,35 @@ Public Class Form2
         End If
 
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, 0, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, 0, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "7" Then
-            Graphics.DrawImage(BMB1, 0, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, 0, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, div4wP1, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, div4wP1, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "8" Then
-            Graphics.DrawImage(BMB1, div4wP1, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, div4wP1, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, div4wP1 * 2, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, div4wP1 * 2, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "9" Then
-            Graphics.DrawImage(BMB1, div4wP1 * 2, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, div4wP1 * 2, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, div4wP1 * 3, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, div4wP1 * 3, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "-" Then
-            Graphics.DrawImage(BMB1, div4wP1 * 3, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, div4wP1 * 3, 0 + div5hP1, imageRec1, GraphicsUnit.Pixel)
         End If
         If opt = 0 Or opt = 1 Or opt = 2 Then
             f1.DrawString("7", keyFont, keyBrush, (div4wP1 / 2.5), (div5hP1 / 4 + 0 + div5hP1))
@@ -494,35 +494,35 @@ Public Class Form2
         End If
 
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, 0, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, 0, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "4" Then
-            Graphics.DrawImage(BMB1, 0, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, 0, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, div4wP1, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, div4wP1, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "5" Then
-            Graphics.DrawImage(BMB1, div4wP1, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, div4wP1, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, div4wP1 * 2, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, div4wP1 * 2, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "6" Then
-            Graphics.DrawImage(BMB1, div4wP1 * 2, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, div4wP1 * 2, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, div4wP1 * 3, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, div4wP1 * 3, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "+" Then
-            Graphics.DrawImage(BMB1, div4wP1 * 3, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, div4wP1 * 3, 0 + div5hP1 * 2 + 1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If opt = 0 Or opt = 1 Or opt = 2 Then
@@ -544,28 +544,28 @@ Public Class Form2
         End If
 
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, 0, 0 + div5hP1 * 3 + 1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, 0, 0 + div5hP1 * 3 + 1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "1" Then
-            Graphics.DrawImage(BMB1, 0, 0 + div5hP1 * 3 + 1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, 0, 0 + div5hP1 * 3 + 1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, div4wP1, 0 + div5hP1 * 3 + 1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, div4wP1, 0 + div5hP1 * 3 + 1, imageRec1, GraphicsUnit.Pixel)
         End If
 
 
         If fD = "2" Then
-            Graphics.DrawImage(BMB1, div4wP1, 0 + div5hP1 * 3 + 1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, div4wP1, 0 + div5hP1 * 3 + 1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, div4wP1 * 2, 0 + div5hP1 * 3 + 1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, div4wP1 * 2, 0 + div5hP1 * 3 + 1, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "3" Then
-            Graphics.DrawImage(BMB1, div4wP1 * 2, 0 + div5hP1 * 3 + 1, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, div4wP1 * 2, 0 + div5hP1 * 3 + 1, imageRec1, GraphicsUnit.Pixel)
         End If
         ' 1 and 0 are valid in every base, so they are always drawn in the button colour.
         f1.DrawString("1", keyFont, keyBrush, (div4wP1 / 2.5), (div5hP1 / 4 + 0 + div5hP1 * 3))
@@ -591,13 +591,11 @@ Public Class Form2
         End If
 
         If fD = "" Then
-            ' VB names are not case-sensitive, so BMBS1 and BMB1 are the bmBS1 and bmb1 loaded
-            ' above for the current orientation.
-            Graphics.DrawImage(BMBS1, div4wP1 * 3, 0 + div5hP1 * 3 + 1, imageRec3, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, div4wP1 * 3, 0 + div5hP1 * 3 + 1, imageRec3, GraphicsUnit.Pixel)
         End If
 
         If fD = "=" Then
-            Graphics.DrawImage(BMB1, div4wP1 * 3, 0 + div5hP1 * 3 + 1, imageRec3, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, div4wP1 * 3, 0 + div5hP1 * 3 + 1, imageRec3, GraphicsUnit.Pixel)
         End If
 
 
@@ -614,25 +612,25 @@ Public Class Form2
         End If
         'IF
         If fD = "" Then
-            Graphics.DrawImage(BMBS1, 0, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
-            Graphics.DrawImage(BMBS1, div4wP1, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
-            Graphics.DrawImage(BMBS1, div4wP1 * 2, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
-            Graphics.DrawImage(BMBS1, div4wP1 * 3, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, 0, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, div4wP1, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, div4wP1 * 2, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmBS1, div4wP1 * 3, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
         End If
         If fD = "hex" Then
-            Graphics.DrawImage(BMB1, 0, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, 0, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "dec" Then
-            Graphics.DrawImage(BMB1, div4wP1, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, div4wP1, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "oct" Then
-            Graphics.DrawImage(BMB1, div4wP1 * 2, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, div4wP1 * 2, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If fD = "bin" Then
-            Graphics.DrawImage(BMB1, div4wP1 * 3, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
+            Graphics.DrawImage(bmb1, div4wP1 * 3, 0 + div5hP1 * 4 + 2, imageRec1, GraphicsUnit.Pixel)
         End If
 
         If opt = 0 Then
