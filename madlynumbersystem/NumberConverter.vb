@@ -4,7 +4,7 @@ Public Class NumberConverter
  ''' matches and the method returns "0".
  ''' </summary>
  Public Function ConvertBase(ByVal value As String, ByVal sourceBase As Integer, ByVal targetBase As Integer)
-        Dim result As String = 0
+        Dim result As String = "0"
         If sourceBase = 2 Then
             ' When both bases match, the input is returned as given and never parsed, so invalid
             ' digits pass through.
